@@ -223,7 +223,7 @@ Public Class NxtBase
         Return CreateNextApiObject("SageNGCOApi.DocumentosGcLin")
 
     End Function
-    Public Function DocumentoComercialAnular(tipo As String, numero As Long, serie As Integer, ano As Integer, ByVal msg As String) As Boolean
+    Public Function DocumentoComercialAnular(tipo As String, numero As Long, serie As Integer, ano As Integer, ByRef msg As String) As Boolean
         Dim bRet As Boolean = False
         Dim fich As Object
 
@@ -251,7 +251,7 @@ Public Class NxtBase
         ReleaseObject(fich)
         Return bRet
     End Function
-    Public Function DocumentoComercialFinalizar(oDoc As Object, iOrigem As Integer, bCriar As Boolean, sMsg As String) As Boolean
+    Public Function DocumentoComercialFinalizar(oDoc As Object, iOrigem As Integer, bCriar As Boolean, ByRef sMsg As String) As Boolean
         Dim lRet As Boolean = False
 
         Try

@@ -4,11 +4,9 @@ Imports zenriVan.zenriVan.Connector
 
 
 ''' <summary>
-''' The Guid here must stay equal to ClassId below. Registered clients find the class by this value,
-''' so changing either one breaks them.
+''' ComClass gives the class the Guid ClassId below. Registered clients find the class by this value,
+''' so changing it breaks them.
 ''' </summary>
-<Runtime.InteropServices.Guid("2489ca83-4697-4c48-b181-245cf703d759")>
-<Runtime.InteropServices.ClassInterface(Runtime.InteropServices.ClassInterfaceType.None)>
 <ComClass(ComWrappSistema.ClassId, ComWrappSistema.InterfaceId, ComWrappSistema.EventsId)>
 Public Class ComWrappSistema
 #Region "definições"

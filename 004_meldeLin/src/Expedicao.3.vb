@@ -142,11 +142,15 @@ Partial Public Class Expedicao
         Dim res As New ArmResult(ArmResult.EnumResultType.success, "")
         ' This is the output parameter the procedure fills in. It starts at 0, so it reads as
         ' success unless the procedure sets it.
-        Dim p1 As New System.Data.Objects.ObjectParameter("RESULT", 0)
+        Dim p1 As New System.Data.Entity.Core.Objects.ObjectParameter("RESULT", 0)
         Dim resSP As Integer = 0
         Dim stError As String = String.Empty
         mLog.LogInfo("ConExpedição::EncomendaCancelar Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
         Try
+            ' The order's ERP stock reservation, if it has one, is annulled first. The order leaves
+            ' expedition only when that succeeded.
+            res = StockDaEncomendaAnularReserva(EncomendaId)
+            If res.resType = ArmResult.EnumResultType.error Then Return res
             resSP = mDbContexto.velvovo_ARM_PrepEncomendasEmExpedicao_Del(EncomendaId, UtilizadorId, p1)
             ' The procedure's result code comes from the RESULT output parameter, not from the
             ' call's return value. Zero means the order was cancelled. Any other code is turned

@@ -282,6 +282,101 @@ Partial Public Class Expedicao
     End Function
 
     ''' <summary>
+    ''' Turns a ready order into an ERP document of the given type, series and sector, one line per
+    ''' article with its separated quantity, records that document on the order and takes the order
+    ''' out of the ready state. With Converte the order's own ERP document is closed as converted.
+    ''' Nothing is written when the ERP session does not start or the ERP refuses the document.
+    ''' </summary>
+    Public Function EncomendaFinalizar(ByVal UtilizadorId As Integer, ByVal EncomendaId As Integer, ByVal TipoDoc As String, ByVal Serie As String, ByVal Sector As String, ByVal Converte As Boolean) As ArmResult
+        Dim result As New ArmResult(ArmResult.EnumResultType.success)
+        Dim Doc As Object = Nothing
+        Dim linha As Object = Nothing
+        Dim terceiro As String = Nothing
+        Dim ctrlPlf As New ObjectParameter("ANTCTRLPLF", 0)
+        Dim ctrlVen As New ObjectParameter("ANTCTRLVEN", 0)
+        Dim semaforo As Boolean = False
+        Dim msgerro As String = ""
+
+        mLog.LogInfo("ConExpedição::EncomendaFinalizar Inicio", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
+        Try
+            Dim param As velvovo_ARM_Parametros = mDbContexto.velvovo_ARM_Parametros.FirstOrDefault()
+            Dim props As List(Of velvovo_ARM_PrepEncomendaPropriedades_Get_Result) = EncomendaPropriedadesGet(EncomendaId)
+            If IsNothing(param) Then
+                result = New ArmResult(ArmResult.EnumResultType.error, ErrorDescription(11900))
+            ElseIf props.Count = 0 OrElse Not props.First.ENCESTADO.Equals(param.EncExpPronta) Then
+                result = New ArmResult(ArmResult.EnumResultType.error, ErrorDescription(11005))
+            Else
+                result = ApiInicializar()
+            End If
+
+            If result.resType = ArmResult.EnumResultType.success Then
+                ' Documents are written one at a time across processes.
+                semaforo = mNxtApi.Semaforo_SetRed()
+                terceiro = mDbContexto.velvovo_ARM_PrepEncomendaNxtCabDetails_Get(EncomendaId).First.TERCEIRO
+                ' The customer's credit limit and overdue controls are off while the document is
+                ' written, and are put back in Finally.
+                mDbContexto.velvovo_ARM_Cliente_ControlaPlafond_Set(terceiro, 0, 0, ctrlPlf, ctrlVen)
+
+                Doc = mNxtApi.NextDocComercialAlocar
+                With Doc.Cab
+                    .TipoDocumento = TipoDoc
+                    .Sector = Sector
+                    .Serie = Serie
+                    .Terceiro = terceiro
+                    .Data = Format(Now, "dd-MM-yyyy")
+                    .Moeda = mNxtApi.ParAplMoedaNacional
+                    .IvaIncluido = 0
+                    .RegimeIva = mNxtApi.ParAplRegIvaNacional
+                End With
+                Doc.Validar()
+
+                For Each f As velvovo_ARM_SeparacaoArtigos_Get_Result In SeparacaoArtigosGet(UtilizadorId, "", EncomendaId, 0, 0)
+                    If f.QntSep > 0 Then
+                        linha = mNxtApi.NextDocComercialLinhaAlocar
+                        linha.TipoDeLinha = 1 'Linha de artigo
+                        linha.Artigo = f.Artigo
+                        linha.Armazem = param.ArmazemExpedicao
+                        Doc.SugereValoresLin(linha, True, True, True, False, True, False, True)
+                        linha.Quantidade = f.QntSep
+                        linha.QuantidadeOrigem = f.QntSep
+                        Doc.AdicionaLinha(linha)
+                        mNxtApi.NextDocumentoLibertaObjecto(linha)
+                    End If
+                Next
+
+                ' With bFinalizar the document is inserted and then finalized, and Doc comes back as
+                ' the finalized document.
+                If mNxtApi.NextDocComercialFinalizar(Doc, 1, True, True, msgerro) Then
+                    mDbContexto.velvovo_ARM_PrepEncomendaPropriedadesExt_Set(EncomendaId, Doc.Cab.TipoDocumento, Doc.Cab.Serie, Doc.Cab.Ano, Doc.Cab.NossoNoDocumento, Convert.ToInt32(Doc.Cab.Serie))
+                    If Converte Then
+                        result = EncomendaConvertidaSet(Doc.Cab.TipoDocumento, Doc.Cab.NossoNoDocumento, Doc.Cab.Serie, Doc.Cab.Ano)
+                    End If
+                    mDbContexto.velvovo_ARM_PrepEncomendasParaFinalizar_Set(EncomendaId, mSettings.PostoId, UtilizadorId)
+                Else
+                    result = New ArmResult(ArmResult.EnumResultType.error, msgerro)
+                End If
+            End If
+        Catch ex As Exception
+            result.resType = ArmResult.EnumResultType.error
+            result.resMessage = "ConExpedição::EncomendaFinalizar Erro: " & ex.Message
+            If Not IsNothing(ex.InnerException) Then
+                result.resMessage = result.resMessage & vbNewLine & "Inner : " & ex.InnerException.Message
+            End If
+            mLog.LogInfo(result.resMessage, EventLogEntryType.Error, 0, True)
+        Finally
+            If Not IsNothing(terceiro) Then
+                mDbContexto.velvovo_ARM_Cliente_ControlaPlafond_Set(terceiro, ctrlPlf.Value, ctrlVen.Value, New ObjectParameter("ANTCTRLPLF", 0), New ObjectParameter("ANTCTRLVEN", 0))
+            End If
+            mNxtApi.NextDocumentoLibertaObjecto(Doc)
+            If semaforo Then mNxtApi.Semaforo_SetGreen()
+            mNxtApi.Terminar()
+        End Try
+        mLog.LogInfo("ConExpedição::EncomendaFinalizar Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
+
+        Return result
+    End Function
+
+    ''' <summary>
     ''' Any non-zero result from IniciarApi is treated as failure, and Terminar is called before the
     ''' error is reported. Exceptions are logged and returned in the result.
     ''' </summary>

@@ -136,7 +136,7 @@ Partial Public Class Expedicao
 
         Try
 
-            _nxtBase = New mireTix.NxtBase(Nothing, mSettings.NxtUserAlt, mSettings.NxtPassWordAlt, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
+            _nxtBase = New mireTix.NxtBase(mLog, mSettings.NxtUserAlt, mSettings.NxtPassWordAlt, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 
             ' A non-zero return means the API did not start, and nothing has been allocated yet.
             Dim _ret As Integer = _nxtBase.IniciarApi(mSettings.NxtPercursoNextWin, mSettings.NxtPercursoLog, mSettings.NxtEmpresa, mSettings.NxtUser, mSettings.NxtPassWord)

@@ -20,7 +20,7 @@ Partial Public Class Expedicao
 
         mLog.LogInfo("ArmConnector:StockDaEncomendaAnularReserva Inicio", mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
         Try
-            MyNEXTconnection = New NxtBase(Nothing, mSettings.NxtUserAlt, mSettings.NxtPassWordAlt, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
+            MyNEXTconnection = New NxtBase(mLog, mSettings.NxtUserAlt, mSettings.NxtPassWordAlt, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 
             Dim mErro As Integer = MyNEXTconnection.IniciarApi(mSettings.NxtPercursoNextWin, _
                                                             mSettings.NxtPercursoLog, _

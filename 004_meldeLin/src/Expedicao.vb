@@ -32,7 +32,7 @@ Partial Public Class Expedicao
     ''' </summary>
     ''' <param name="Log">Instância da classe de Log</param>
     ''' <param name="sett">Instância da classe de Settings</param>
-    Sub New(ByRef Log As velvovoCore.WinLogger, ByRef sett As Settings)
+    Sub New(ByRef Log As WinLogger, ByRef sett As Settings)
         ' The logger and settings are the caller's instances and are shared, not copied. The
         ' database context and NextGcoApi are still created and owned by this instance, and
         ' Dispose releases them.
@@ -82,7 +82,7 @@ Partial Public Class Expedicao
     ''' <param name="UtilizadorId">Id (BD ArmazemBD) do utilizador</param>
     ''' <param name="desde">Data inicial</param>
     Public Function EncomendasNaoSatisfeitasGet(ByVal UtilizadorId As Integer, ByVal desde As Date) As List(Of velvovo_ARM_PrepEncomendasNaoSatisfeitas_Get_Result)
-        Dim result As System.Data.Objects.ObjectResult(Of velvovo_ARM_PrepEncomendasNaoSatisfeitas_Get_Result) = Nothing
+        Dim result As System.Data.Entity.Core.Objects.ObjectResult(Of velvovo_ARM_PrepEncomendasNaoSatisfeitas_Get_Result) = Nothing
         Dim errText As String = String.Empty
 
         ' The last argument is True only when TipoLog is EmDebug, so start and end entries depend
@@ -110,7 +110,7 @@ Partial Public Class Expedicao
     ''' <param name="UtilizadorId">Id (BD ArmazemBD) do utilizador</param>
     ''' <param name="desde">Data inicial</param>
     Public Function EncomendasParaPackingListGet(ByVal UtilizadorId As Integer, ByVal desde As Date) As List(Of velvovo_ARM_PrepEncomendasParaPckList_Get_Result)
-        Dim result As System.Data.Objects.ObjectResult(Of velvovo_ARM_PrepEncomendasParaPckList_Get_Result) = Nothing
+        Dim result As System.Data.Entity.Core.Objects.ObjectResult(Of velvovo_ARM_PrepEncomendasParaPckList_Get_Result) = Nothing
         Dim errText As String = String.Empty
 
         mLog.LogInfo("ConExpedição::EncomendasParaPackingListGet Inicio", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
@@ -168,7 +168,7 @@ Partial Public Class Expedicao
     ''' </summary>
     ''' <param name="encId">Id da encomenda</param>
     Public Function EncomendaPropriedadesGet(ByVal encId As Integer) As List(Of velvovo_ARM_PrepEncomendaPropriedades_Get_Result)
-        Dim result As System.Data.Objects.ObjectResult(Of velvovo_ARM_PrepEncomendaPropriedades_Get_Result) = Nothing
+        Dim result As System.Data.Entity.Core.Objects.ObjectResult(Of velvovo_ARM_PrepEncomendaPropriedades_Get_Result) = Nothing
         Dim errText As String = String.Empty
 
         mLog.LogInfo("ConExpedição::EncomendaPropriedadesGet Inicio", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
@@ -192,7 +192,7 @@ Partial Public Class Expedicao
     Public Function EncomendaPercSatisfacaoGet(ByVal encId As Integer) As Double
         ' The procedure returns a single nullable Decimal column. Only its first row is read
         ' below.
-        Dim result As System.Data.Objects.ObjectResult(Of System.Nullable(Of Decimal)) = Nothing
+        Dim result As System.Data.Entity.Core.Objects.ObjectResult(Of System.Nullable(Of Decimal)) = Nothing
         Dim errText As String = String.Empty
         Dim res As Double = 0
 
@@ -224,7 +224,7 @@ Partial Public Class Expedicao
     ''' </summary>
     ''' <param name="desde">Data desde onde se consideram encomendas e rupturas</param>
     Public Function EncomendasBoasParaExpedicaoGet(ByVal desde As Date) As List(Of velvovo_ARM_PrepEncomendasBoasParaExpedicao_Get_Result)
-        Dim result As System.Data.Objects.ObjectResult(Of velvovo_ARM_PrepEncomendasBoasParaExpedicao_Get_Result) = Nothing
+        Dim result As System.Data.Entity.Core.Objects.ObjectResult(Of velvovo_ARM_PrepEncomendasBoasParaExpedicao_Get_Result) = Nothing
         Dim errText As String = String.Empty
 
         mLog.LogInfo("ConExpedição::EncomendasBoasParaExpedicaoGet Inicio", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
@@ -246,7 +246,7 @@ Partial Public Class Expedicao
     ''' </summary>
     ''' <param name="desde">Data desde onde se consideram encomendas e rupturas</param>
     Public Function EncomendasBoasParaRecolhaoGet(ByVal desde As Date) As List(Of velvovo_ARM_PrepEncomendasBoasParaRecolha_Get_Result)
-        Dim result As System.Data.Objects.ObjectResult(Of velvovo_ARM_PrepEncomendasBoasParaRecolha_Get_Result) = Nothing
+        Dim result As System.Data.Entity.Core.Objects.ObjectResult(Of velvovo_ARM_PrepEncomendasBoasParaRecolha_Get_Result) = Nothing
         Dim errText As String = String.Empty
 
         mLog.LogInfo("ConExpedição::EncomendasBoasParaRecolhaoGet Inicio", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
@@ -270,7 +270,7 @@ Partial Public Class Expedicao
         Dim codResult As Integer = 0
         ' The name "RESULT" must match the procedure's output parameter. The value is read back
         ' after the call.
-        Dim outResult As New System.Data.Objects.ObjectParameter("RESULT", 0)
+        Dim outResult As New System.Data.Entity.Core.Objects.ObjectParameter("RESULT", 0)
         Dim lParams As IQueryable(Of velvovo_ARM_Parametros)
         Dim it As velvovo_ARM_Parametros = Nothing
 
@@ -322,7 +322,7 @@ Partial Public Class Expedicao
     ''' <param name="Encomenda">Id da encomenda</param>
     Public Function EncomendaParaRecolhaSet(ByVal Encomenda As Long, ByVal user As Long, ByVal terminal As String, ByVal Modo As Integer) As ArmResult
         Dim codResult As Integer = 0
-        Dim outResult As New System.Data.Objects.ObjectParameter("RESULT", 0)
+        Dim outResult As New System.Data.Entity.Core.Objects.ObjectParameter("RESULT", 0)
         Dim lParams As IQueryable(Of velvovo_ARM_Parametros)
         Dim it As velvovo_ARM_Parametros = Nothing
         Dim rResult As meldeLin.ArmResult = New meldeLin.ArmResult(ArmResult.EnumResultType.success, "")
@@ -366,7 +366,7 @@ Partial Public Class Expedicao
     ''' </summary>
     Public Function EncomendasEmRecolhaGet() As List(Of velvovo_ARM_PrepEncomendasEmRecolha_Get_Result)
         ' This query takes no date, so every order currently in picking is returned.
-        Dim result As System.Data.Objects.ObjectResult(Of velvovo_ARM_PrepEncomendasEmRecolha_Get_Result) = Nothing
+        Dim result As System.Data.Entity.Core.Objects.ObjectResult(Of velvovo_ARM_PrepEncomendasEmRecolha_Get_Result) = Nothing
         Dim errText As String = String.Empty
 
         mLog.LogInfo("ConExpedição::EncomendasEmRecolhaGet Inicio", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
@@ -388,7 +388,7 @@ Partial Public Class Expedicao
     ''' </summary>
     ''' <param name="Desde">Datas inicial a considerar nas encomendas prontas ou rupturas</param>
     Public Function EncomendasEmExpedicaoGet(ByVal Desde As Date) As List(Of velvovo_ARM_PrepEncomendasEmExpedicao_Get_Result)
-        Dim result As System.Data.Objects.ObjectResult(Of velvovo_ARM_PrepEncomendasEmExpedicao_Get_Result) = Nothing
+        Dim result As System.Data.Entity.Core.Objects.ObjectResult(Of velvovo_ARM_PrepEncomendasEmExpedicao_Get_Result) = Nothing
         Dim errText As String = String.Empty
 
         mLog.LogInfo("ConExpedição::EncomendasEmExpedicaoGet Inicio", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
@@ -410,7 +410,7 @@ Partial Public Class Expedicao
     ''' </summary>
     Public Function EncomendasArtigosEmExpedicaoGet() As List(Of velvovo_ARM_PrepEncomendasArtEmExpedicao_Get_Result)
         ' This returns item lines rather than orders, and it takes no date filter.
-        Dim result As System.Data.Objects.ObjectResult(Of velvovo_ARM_PrepEncomendasArtEmExpedicao_Get_Result) = Nothing
+        Dim result As System.Data.Entity.Core.Objects.ObjectResult(Of velvovo_ARM_PrepEncomendasArtEmExpedicao_Get_Result) = Nothing
         Dim errText As String = String.Empty
 
         mLog.LogInfo("ConExpedição::EncomendasArtigosEmExpedicaoGet Inicio", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
@@ -431,7 +431,7 @@ Partial Public Class Expedicao
     ''' Encomendas prontas para recolha
     ''' </summary>
     Public Function EncomendasProntasGet(ByVal Desde As Date) As List(Of velvovo_ARM_PrepEncomendasProntas_Get_Result)
-        Dim result As System.Data.Objects.ObjectResult(Of velvovo_ARM_PrepEncomendasProntas_Get_Result) = Nothing
+        Dim result As System.Data.Entity.Core.Objects.ObjectResult(Of velvovo_ARM_PrepEncomendasProntas_Get_Result) = Nothing
         Dim errText As String = String.Empty
 
         mLog.LogInfo("ConExpedição::EncomendasProntasGet Inicio", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
@@ -452,7 +452,7 @@ Partial Public Class Expedicao
     ''' Encomendas em recolha de separação
     ''' </summary>
     Public Function EncomendasEmSeparacaoGet(ByVal Desde As Date) As List(Of velvovo_ARM_PrepEncomendasEmSeparacao_Get_Result)
-        Dim result As System.Data.Objects.ObjectResult(Of velvovo_ARM_PrepEncomendasEmSeparacao_Get_Result) = Nothing
+        Dim result As System.Data.Entity.Core.Objects.ObjectResult(Of velvovo_ARM_PrepEncomendasEmSeparacao_Get_Result) = Nothing
         Dim errText As String = String.Empty
 
         mLog.LogInfo("ConExpedição::EncomendasEmSeparacaoGet Inicio", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
@@ -475,7 +475,7 @@ Partial Public Class Expedicao
     Public Function RecolhaQuantidadeSet(ByVal UtilizadorId As Integer, ByVal Terminal As String, ByVal EncomendaId As Integer, ByVal CodArtigo As String, ByVal Quantidade As Double) As List(Of velvovo_ARM_RecolhaQuantidade_Set_Result)
         ' The procedure returns a result set instead of a plain code, so the caller gets the rows
         ' it produces for the recorded quantity.
-        Dim result As System.Data.Objects.ObjectResult(Of velvovo_ARM_RecolhaQuantidade_Set_Result) = Nothing
+        Dim result As System.Data.Entity.Core.Objects.ObjectResult(Of velvovo_ARM_RecolhaQuantidade_Set_Result) = Nothing
         Dim resCode As Integer = 0
         Dim errText As String = String.Empty
 

@@ -20,7 +20,7 @@ Public Class Inventario
     Private disposed As Boolean = False
     Dim gl_dbContexto As brameRel.GestArmEntities = Nothing
     Private mSettings As Settings = Nothing
-    Private mLog As velvovoCore.WinLogger = Nothing
+    Private mLog As WinLogger = Nothing
     Private mDebugActivo As Boolean = False
     Private mNxtApi As NextGcoApi = Nothing
 
@@ -36,7 +36,7 @@ Public Class Inventario
         MyBase.New()
         mSettings = New Settings
         gl_dbContexto = New brameRel.GestArmEntities(mSettings.ConnectionString)
-        mLog = New velvovoCore.WinLogger(cLogFileName)
+        mLog = New WinLogger(cLogFileName)
         mDebugActivo = (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
         mNxtApi = New NextGcoApi()
     End Sub

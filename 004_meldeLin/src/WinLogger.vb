@@ -154,4 +154,12 @@ Public Class WinLogger
         EmErro = 0
         EmDebug = 1
     End Enum
+
+    ''' <summary>
+    ''' Event ids for LogInfo.
+    ''' </summary>
+    Public Enum LogEvent
+        General = 0
+        Errorinternal = 1
+    End Enum
 End Class

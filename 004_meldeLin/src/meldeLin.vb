@@ -88,7 +88,7 @@ Public Class Settings
             ' This keeps the password in the connection string after the connection is opened.
             oSQLBuilder.PersistSecurityInfo = True
 
-            Dim oEntBuilder As New System.Data.EntityClient.EntityConnectionStringBuilder()
+            Dim oEntBuilder As New System.Data.Entity.Core.EntityClient.EntityConnectionStringBuilder()
 
             oEntBuilder.ProviderConnectionString = oSQLBuilder.ToString
             oEntBuilder.Metadata = "res://*/GestArmModel.csdl|res://*/GestArmModel.ssdl|res://*/GestArmModel.msl"
@@ -373,11 +373,15 @@ Public Class Settings
 #End Region
 #Region "Enumerados"
     ''' <summary>
-    ''' EmErro is 0, so it is the default value of the enum.
+    ''' EmErro is 0, so it is the default value of the enum. The business layer names the debug level
+    ''' Trace, LogLigacao or Debug.
     ''' </summary>
     Public Enum EnumTipoLog
         EmErro = 0
         EmDebug = 1
+        Trace = EmDebug
+        LogLigacao = EmDebug
+        Debug = EmDebug
     End Enum
 #End Region
 End Class
@@ -389,7 +393,7 @@ Public Class ArmResult
     Property resType As EnumResultType
     Property resMessage As String
 
-    Sub New(Type As EnumResultType, Message As String)
+    Sub New(Type As EnumResultType, Optional Message As String = "")
         resType = Type
         resMessage = Message
     End Sub

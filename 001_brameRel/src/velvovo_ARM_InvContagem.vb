@@ -1,0 +1,3 @@
+Public Class velvovo_ARM_InvContagem
+    Public Property Id As Integer
+End Class
