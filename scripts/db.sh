@@ -1,7 +1,7 @@
 #!/bin/sh
 # Installs MariaDB when it is missing, starts it, creates the database and user that the settings name
 # (SqlServer, SqlBaseDados, SqlUser, SqlPassword in the example client's config) and loads GestArm's
-# tables and procedures, then the ERP stand-in's tables and the sample company.
+# tables, the ERP stand-in's tables, GestArm's views and procedures and the sample company.
 #   scripts/db.sh           set up and load (needs root for the install and the first start)
 #   scripts/db.sh --reload  drop and load the database again, as the settings' user (what the tests do)
 set -e
@@ -20,4 +20,4 @@ if [ "$1" != "--reload" ]; then
 fi
 
 mysql -h "$HOST" -u "$USR" -p"$PASS" -e "DROP DATABASE IF EXISTS \`$DB\`; CREATE DATABASE \`$DB\` CHARACTER SET utf8mb4 COLLATE utf8mb4_general_ci;"
-cat 001_brameRel/sql/*.sql stubs/erp/schema.sql stubs/erp/sample.sql | mysql -h "$HOST" -u "$USR" -p"$PASS" "$DB"
+cat 001_brameRel/sql/schema.sql stubs/erp/schema.sql $(ls 001_brameRel/sql/*.sql | grep -v schema.sql) stubs/erp/sample.sql | mysql -h "$HOST" -u "$USR" -p"$PASS" "$DB"

@@ -875,9 +875,9 @@ Friend Class BlSistema
                     If rec.INACTIVO = 0 Then
                         .CODIGO = rec.CODIGO
                         .NOME = rec.NOME
+                        retcw.Lst.Add(efet)
                     End If
                 End With
-                retcw.Lst.Add(efet)
             Next
 
         Catch ex As Exception

@@ -138,13 +138,14 @@ Module Program
         End If
         Dim campos As New List(Of String)
         Dim listas As New List(Of KeyValuePair(Of String, IEnumerable))
-        For Each p In valor.GetType.GetProperties(BindingFlags.Public Or BindingFlags.Instance)
-            If p.GetIndexParameters.Length > 0 Then Continue For
-            Dim v = p.GetValue(valor)
-            If TypeOf v Is IEnumerable AndAlso Not TypeOf v Is String AndAlso Not TypeOf v Is Byte() Then
-                listas.Add(New KeyValuePair(Of String, IEnumerable)(p.Name, CType(v, IEnumerable)))
+        Dim membros = valor.GetType.GetProperties(BindingFlags.Public Or BindingFlags.Instance).Where(Function(p) p.GetIndexParameters.Length = 0).
+            Select(Function(p) New KeyValuePair(Of String, Object)(p.Name, p.GetValue(valor))).
+            Concat(valor.GetType.GetFields(BindingFlags.Public Or BindingFlags.Instance).Select(Function(f) New KeyValuePair(Of String, Object)(f.Name, f.GetValue(valor))))
+        For Each m In membros
+            If TypeOf m.Value Is IEnumerable AndAlso Not TypeOf m.Value Is String AndAlso Not TypeOf m.Value Is Byte() Then
+                listas.Add(New KeyValuePair(Of String, IEnumerable)(m.Key, CType(m.Value, IEnumerable)))
             Else
-                campos.Add(p.Name & "=" & Texto(v))
+                campos.Add(m.Key & "=" & Texto(m.Value))
             End If
         Next
         If TypeOf valor Is IEnumerable Then listas.Add(New KeyValuePair(Of String, IEnumerable)("itens", CType(valor, IEnumerable)))

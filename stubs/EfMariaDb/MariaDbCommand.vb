@@ -119,7 +119,7 @@ Public Class MariaDbCommand
                 Dim s As New BufferedDataReader.ResultSet(reader.FieldCount)
                 For i = 0 To reader.FieldCount - 1
                     s.Names(i) = reader.GetName(i)
-                    If Not ResultTypes.TryGetValue(s.Names(i), s.Types(i)) Then s.Types(i) = reader.GetFieldType(i)
+                    If Not ResultTypes.TryGetValue(If(i = 0 AndAlso ResultTypes.ContainsKey(""), "", s.Names(i)), s.Types(i)) Then s.Types(i) = reader.GetFieldType(i)
                 Next
                 While reader.Read()
                     Dim values(reader.FieldCount - 1) As Object

@@ -88,8 +88,13 @@ Friend Class SqlGenerator
     ' Expected result column types, from a row type or a collection of one.
     Private Sub SetResultTypes(type As TypeUsage)
         Dim collection = TryCast(type.EdmType, CollectionType)
-        Dim row = DirectCast(If(collection Is Nothing, type, collection.TypeUsage).EdmType, RowType)
-        For Each p In row.Properties
+        Dim element = If(collection Is Nothing, type, collection.TypeUsage).EdmType
+        If TypeOf element Is PrimitiveType Then
+            ' A scalar result: its first column, whatever the name.
+            _command.ResultTypes("") = DirectCast(element, PrimitiveType).ClrEquivalentType
+            Return
+        End If
+        For Each p In DirectCast(element, RowType).Properties
             _command.ResultTypes(p.Name) = DirectCast(p.TypeUsage.EdmType, PrimitiveType).ClrEquivalentType
         Next
     End Sub

@@ -91,3 +91,8 @@ INSERT INTO velvovo_ARM_InvContagem (Terminal, DataContagem, CodigoBarras, CodAr
   ('T01', '2026-12-10 09:05', '5600000000028', 'A1', 'ART02', 'UN', 'UN', 48, 48),
   ('T02', '2026-12-11 10:00', '5600000000011', 'A1', 'ART01', 'UN', 'UN', 3, 3),
   ('T02', '2026-12-10 11:00', '5600000000042', 'A2', 'ART04', 'UN', 'UN', 7, 7);
+-- Order 3 was released, picked and separated on terminal T02 and is ready.
+INSERT INTO velvovo_ARM_Encomendas (Id, Estado, Prioridade, Terminal, ModoRecolha, UserExpedicao, DataIniExpedicao, DataFimExpedicao)
+  VALUES (3, 5, 2, 'T02', 0, 2, '2026-12-15 08:30', '2026-12-15 09:10');
+INSERT INTO velvovo_ARM_EncEmExpLines (Encomenda, EncLinha, Artigo, Descricao, LinExtra, QntNec, QntRec, QntSep, QntTrf) VALUES
+  (3, 6, 'ART01', 'Parafuso M6x20', 0, 4, 4, 4, 0), (3, 7, 'ART05', 'Chave de fendas 6mm', 0, 1, 1, 1, 0);
