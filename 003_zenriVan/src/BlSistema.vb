@@ -606,6 +606,7 @@ Friend Class BlSistema
                 .SobraSerie = par.SobraSerie
                 .SobraSector = par.SobraSector
                 .MaxLinInventario = par.MaxLinInventario
+                .EncEmConferencia = par.EncEmConferencia
             End With
             sqlres = Nothing
             ' If the connector returns Nothing, reading resType on the next line throws and the

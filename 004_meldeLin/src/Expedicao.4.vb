@@ -347,7 +347,7 @@ Partial Public Class Expedicao
                 ' With bFinalizar the document is inserted and then finalized, and Doc comes back as
                 ' the finalized document.
                 If mNxtApi.NextDocComercialFinalizar(Doc, 1, True, True, msgerro) Then
-                    mDbContexto.velvovo_ARM_PrepEncomendaPropriedadesExt_Set(EncomendaId, Doc.Cab.TipoDocumento, Doc.Cab.Serie, Doc.Cab.Ano, Doc.Cab.NossoNoDocumento, Convert.ToInt32(Doc.Cab.Serie))
+                    mDbContexto.velvovo_ARM_PrepEncomendaPropriedadesExt_Set(EncomendaId, Doc.Cab.TipoDocumento, Doc.Cab.Serie, CInt(Doc.Cab.Ano), CInt(Doc.Cab.NossoNoDocumento), CInt(Doc.Cab.Serie))
                     If Converte Then
                         result = EncomendaConvertidaSet(Doc.Cab.TipoDocumento, Doc.Cab.NossoNoDocumento, Doc.Cab.Serie, Doc.Cab.Ano)
                     End If

@@ -192,6 +192,7 @@ Public Class Sistema
             update.EncExpPronta = par.EncExpPronta
             update.EncFacturada = par.EncFacturada
             update.EncSuspensa = par.EncSuspensa
+            update.EncEmConferencia = par.EncEmConferencia
 
             ''Reserva de stocks
             update.ReservaStkQuando = par.ReservaStkQuando
