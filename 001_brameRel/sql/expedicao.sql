@@ -215,14 +215,10 @@ BEGIN
     CASE WHEN ORDENACAO = 2 THEN l.CodLocalizacao END, CASE WHEN ORDENACAO = 3 THEN l.CodLocalizacao END DESC, l.Id;
 END //
 
--- The same list with the extra lines too.
+-- The same list, asked for without a terminal.
 CREATE PROCEDURE velvovo_ARM_RecolhaArtigosEX_Get(IN USERID INT, IN TERMINAL VARCHAR(50), IN ENCOMENDA INT, IN ORDENACAO INT, IN MODOBASE INT)
 BEGIN
-  SELECT l.* FROM velvovo_ARM_EncLinhasV l
-  WHERE l.Encomenda = ENCOMENDA
-    AND (MODOBASE = 0 OR (MODOBASE = 1 AND l.QntRec < l.QntNec) OR (MODOBASE = 2 AND l.QntRec >= l.QntNec))
-  ORDER BY CASE WHEN ORDENACAO = 0 THEN l.Artigo END, CASE WHEN ORDENACAO = 1 THEN l.Artigo END DESC,
-    CASE WHEN ORDENACAO = 2 THEN l.CodLocalizacao END, CASE WHEN ORDENACAO = 3 THEN l.CodLocalizacao END DESC, l.Id;
+  CALL velvovo_ARM_RecolhaArtigos_Get(USERID, TERMINAL, ENCOMENDA, ORDENACAO, MODOBASE);
 END //
 
 CREATE PROCEDURE velvovo_ARM_SeparacaoArtigos_Get(IN USERID INT, IN TERMINAL VARCHAR(50), IN ENCOMENDA INT, IN ORDENACAO INT, IN MODOBASE INT)
