@@ -262,7 +262,7 @@ Friend Class BlInventario
                 ' Fechada is True only for a real closing date: Nothing gives False, the sentinel
                 ' gives False, and any other date gives True. PreparacaoHeaderGet uses the same
                 ' literal and rule, so the two must change together.
-                itm = New CWPreparacaoHeader With {.DataFecho = IIf(IsNothing(itmHeader.DataFecho), CDate("31-12-1899"), itmHeader.DataFecho), .DataCriacao = itmHeader.DataCriacao, .Descricao = itmHeader.Descricao, .Fechada = IIf(IIf(IsNothing(itmHeader.DataFecho), True, itmHeader.DataFecho = CDate("31-12-1899")), False, True), .Id = itmHeader.Id, .Tipo = itmHeader.Tipo, .resType = CWExpResult.EnumResultType.success}
+                itm = New CWPreparacaoHeader With {.DataFecho = IIf(IsNothing(itmHeader.DataFecho), #12/31/1899#, itmHeader.DataFecho), .DataCriacao = itmHeader.DataCriacao, .Descricao = itmHeader.Descricao, .Fechada = IIf(IIf(IsNothing(itmHeader.DataFecho), True, itmHeader.DataFecho = #12/31/1899#), False, True), .Id = itmHeader.Id, .Tipo = itmHeader.Tipo, .resType = CWExpResult.EnumResultType.success}
 
                 resLst.Lst.Add(itm)
             Next
@@ -346,8 +346,8 @@ Friend Class BlInventario
             If IsNothing(objPH) Then
                 resObj = New CWPreparacaoHeader
                 resObj.Id = 0
-                resObj.DataCriacao = CDate("31-12-1899")
-                resObj.DataFecho = CDate("31-12-1899")
+                resObj.DataCriacao = #12/31/1899#
+                resObj.DataFecho = #12/31/1899#
                 resObj.Fechada = False
                 resObj.Tipo = CWPreparacaoHeader.EnumPreparacaoTipo.InventarioInicial
                 resObj.Descricao = ""
@@ -357,10 +357,10 @@ Friend Class BlInventario
                 resObj = New CWPreparacaoHeader
                 resObj.Id = objPH.Id
                 resObj.DataCriacao = objPH.DataCriacao
-                resObj.DataFecho = IIf(IsNothing(objPH.DataFecho), CDate("31-12-1899"), objPH.DataFecho)
+                resObj.DataFecho = IIf(IsNothing(objPH.DataFecho), #12/31/1899#, objPH.DataFecho)
                 ' Same open/closed rule as in PreparacoesHeadersGet. A closing date equal to the
                 ' sentinel still counts as open.
-                resObj.Fechada = IIf(IIf(IsNothing(objPH.DataFecho), True, objPH.DataFecho = CDate("31-12-1899")), False, True)
+                resObj.Fechada = IIf(IIf(IsNothing(objPH.DataFecho), True, objPH.DataFecho = #12/31/1899#), False, True)
                 resObj.Descricao = objPH.Descricao
                 resObj.Tipo = objPH.Tipo
                 resObj.resType = CWExpResult.EnumResultType.success

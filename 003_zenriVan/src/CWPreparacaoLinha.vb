@@ -78,11 +78,10 @@ Public Class CWPreparacaoLinha
         ArmNome = _ArmNome
         ArmExistencia = IIf(IsNothing(_ArmExistencia), 0, _ArmExistencia)
         ArmContagem = IIf(IsNothing(_ArmContagem), 0, _ArmContagem)
-        ' A null count date takes the value of the string "31-12-1899", converted to Date using
-        ' the current culture's date format.
-        ArmDataCont = IIf(IsNothing(_ArmDataCont), "31-12-1899", _ArmDataCont)
+        ' A null count date (and generation date) takes the placeholder date 31-12-1899.
+        ArmDataCont = IIf(IsNothing(_ArmDataCont), #12/31/1899#, _ArmDataCont)
         Gerado = _Gerado
-        DataGeracao = IIf(IsNothing(_DataGeracao), "31-12-1899", _DataGeracao)
+        DataGeracao = IIf(IsNothing(_DataGeracao), #12/31/1899#, _DataGeracao)
         ' A null document type becomes an empty string. The numbers in this group fall back to 0.
         IdNxtTpDoc = IIf(IsNothing(_IdNxtTpDoc), "", _IdNxtTpDoc)
         IdNxtSerie = IIf(IsNothing(_IdNxtSerie), 0, _IdNxtSerie)
