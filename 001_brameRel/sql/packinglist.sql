@@ -5,10 +5,10 @@
 
 DELIMITER //
 
--- The orders ready (EncExpPronta) whose date is DATADESDE or later.
+-- The orders ready (EncExpPronta) whose date is DATADESDE or later: the list of ready orders.
 CREATE PROCEDURE velvovo_ARM_PrepEncomendasParaPckList_Get(IN DATADESDE DATETIME)
 BEGIN
-  SELECT v.* FROM velvovo_ARM_EncomendasV v WHERE v.DATA >= DATE(DATADESDE) AND v.ENCESTADO = v.EncExpPronta ORDER BY v.DATA, v.ENCNUMERO;
+  CALL velvovo_ARM_PrepEncomendasProntas_Get(DATADESDE);
 END //
 
 -- The order's packing lines. An order that has none first gets one for each line in expedition with a
