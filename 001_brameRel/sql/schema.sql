@@ -1,4 +1,5 @@
--- GestArm's own tables (MariaDB). The procedures are in the procs_*.sql files beside this one.
+-- GestArm's own tables (MariaDB). The views and procedures are in sistema.sql, expedicao.sql, conferencia.sql,
+-- packinglist.sql and inventario.sql beside this one.
 
 CREATE TABLE velvovo_ARM_Parametros (
   Id INT AUTO_INCREMENT PRIMARY KEY,
@@ -46,7 +47,9 @@ CREATE TABLE velvovo_ARM_Encomendas (
   UserExpedicao INT NULL, DataIniExpedicao DATETIME NULL, DataFimExpedicao DATETIME NULL,
   UserAlteracao INT NULL, DataAlteracao DATETIME NULL,
   DestTpDoc VARCHAR(20) NULL, DestSerie VARCHAR(20) NULL, DestAno INT NULL, DestNumDoc INT NULL, DestSerieOriginal INT NULL,
-  DataFaturacao DATETIME NULL
+  DataFaturacao DATETIME NULL,
+  FOREIGN KEY (Estado) REFERENCES velvovo_ARM_EstadoEncomendas (Id),
+  FOREIGN KEY (Prioridade) REFERENCES velvovo_ARM_PrioridadeEncomendas (Id)
 );
 
 CREATE TABLE velvovo_ARM_EncEmExpLines (

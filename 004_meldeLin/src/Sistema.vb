@@ -372,6 +372,9 @@ Public Class Sistema
             If Not IsNothing(ex.InnerException) Then
                 cTmp &= vbCrLf & "Inner : " & ex.InnerException.Message
             End If
+            ' A refused delete puts the row back as unchanged, so the context's later saves do not
+            ' try it again.
+            If Not IsNothing(update) Then gl_dbContexto.Entry(update).State = System.Data.Entity.EntityState.Unchanged
 
             mLog.LogInfo(cTmp, EventLogEntryType.Error, 0, True)
             res.resType = ArmResult.EnumResultType.error
@@ -496,6 +499,9 @@ Public Class Sistema
             If Not IsNothing(ex.InnerException) Then
                 cTmp &= vbCrLf & "Inner : " & ex.InnerException.Message
             End If
+            ' A refused delete puts the row back as unchanged, so the context's later saves do not
+            ' try it again.
+            If Not IsNothing(update) Then gl_dbContexto.Entry(update).State = System.Data.Entity.EntityState.Unchanged
 
             mLog.LogInfo(cTmp, EventLogEntryType.Error, 0, True)
             res.resType = ArmResult.EnumResultType.error

@@ -41,11 +41,12 @@ Public Class Base100C
     Public Property Api_Debug As Boolean
 
     ''' <summary>
-    ''' 0 when the company exists and the login and password are one of its API users. Otherwise 1,
-    ''' and the reason is written to the diagnostic file SageNGCOApi.xml in PercLOG.
+    ''' 0 when the company exists and the login and password are one of its API users (the password
+    ''' compared exactly, case and spaces). Otherwise 1, and the reason is written to the diagnostic
+    ''' file SageNGCOApi.xml in PercLOG.
     ''' </summary>
     Public Function Iniciar() As Integer
-        If Valor("SELECT COUNT(*) FROM erp_empresa e JOIN erp_utilizadores u ON u.EMPRESA = e.CODIGO WHERE e.CODIGO = @p0 AND u.LOGIN = @p1 AND u.PASSWORD = @p2", Empresa, Login, Password) > 0 Then
+        If Valor("SELECT COUNT(*) FROM erp_empresa e JOIN erp_utilizadores u ON u.EMPRESA = e.CODIGO WHERE e.CODIGO = @p0 AND u.LOGIN = @p1 AND u.PASSWORD = BINARY @p2", Empresa, Login, Password) > 0 Then
             ErpDb.Empresa = Empresa
             Return 0
         End If

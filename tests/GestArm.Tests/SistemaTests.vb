@@ -39,6 +39,8 @@ Public Class SistemaTests
 
     <Fact>
     Public Sub J3_Prioridades()
+        ' a priority that an order uses stays, and the refusal holds up no later change
+        Assert.Equal(CWExpResult.EnumResultType.error, sis.EncomendasPrioridadeDelete(2).resType)
         Assert.Equal(CWExpResult.EnumResultType.success, sis.EncomendasPrioridadeAdd("Baixa", 42).resType)
         Assert.Equal("Normal,Urgente,Baixa", Lista(sis.EncomendasPrioridadesGetAll().Lst, Function(p) p.Prioridade))
         sis.EncomendasPrioridadeUpdate(3, "Muito baixa", 43)
@@ -53,6 +55,8 @@ Public Class SistemaTests
 
     <Fact>
     Public Sub J4_Estados()
+        ' a state that an order uses stays, and the refusal holds up no later change
+        Assert.Equal(CWExpResult.EnumResultType.error, sis.EncomendasEstadoDelete(5).resType)
         sis.EncomendasEstadoAdd("Devolvida", 10, 0)
         Assert.Equal(10, sis.EncomendasEstadosGetAll().Lst.Count)
         sis.EncomendasEstadoUpdate(10, "Devolvida ao cliente", 11, 1)
