@@ -147,20 +147,24 @@ Partial Public Class Expedicao
         Dim stError As String = String.Empty
         mLog.LogInfo("ConExpedição::EncomendaCancelar Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
         Try
-            ' The order's ERP stock reservation, if it has one, is annulled first. The order leaves
-            ' expedition only when that succeeded.
-            res = StockDaEncomendaAnularReserva(EncomendaId)
-            If res.resType = ArmResult.EnumResultType.error Then Return res
-            resSP = mDbContexto.velvovo_ARM_PrepEncomendasEmExpedicao_Del(EncomendaId, UtilizadorId, p1)
-            ' The procedure's result code comes from the RESULT output parameter, not from the
-            ' call's return value. Zero means the order was cancelled. Any other code is turned
-            ' into a message by ErrorDescription and returned as an error.
-            resSP = CInt(p1.Value)
+            ' The order leaves expedition and its ERP stock reservation, if it has one, is annulled
+            ' in one transaction: a refused cancel annuls nothing, and an annulment the ERP refuses
+            ' keeps the order in expedition.
+            Using transaccao = mDbContexto.Database.BeginTransaction()
+                resSP = mDbContexto.velvovo_ARM_PrepEncomendasEmExpedicao_Del(EncomendaId, UtilizadorId, p1)
+                ' The procedure's result code comes from the RESULT output parameter, not from the
+                ' call's return value. Zero means the order was cancelled. Any other code is turned
+                ' into a message by ErrorDescription and returned as an error.
+                resSP = CInt(p1.Value)
 
-            If resSP <> 0 Then
-                res.resMessage = ErrorDescription(resSP)
-                res.resType = ArmResult.EnumResultType.error
-            End If
+                If resSP <> 0 Then
+                    res.resMessage = ErrorDescription(resSP)
+                    res.resType = ArmResult.EnumResultType.error
+                Else
+                    res = StockDaEncomendaAnularReserva(EncomendaId)
+                    If res.resType = ArmResult.EnumResultType.success Then transaccao.Commit()
+                End If
+            End Using
         Catch ex As Exception
             stError = "ConExpedição::EncomendaCancelar Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then

@@ -20,6 +20,9 @@ Partial Public Class Expedicao
 
         mLog.LogInfo("ArmConnector:StockDaEncomendaAnularReserva Inicio", mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
         Try
+            ' With no working record for the order there is nothing to annul, and no ERP session is
+            ' started.
+            If (From it In mDbContexto.velvovo_ARM_EncEmExpTransf Where it.Encomenda = Encomenda).Count = 0 Then Exit Try
             MyNEXTconnection = New NxtBase(mLog, mSettings.NxtUserAlt, mSettings.NxtPassWordAlt, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 
             Dim mErro As Integer = MyNEXTconnection.IniciarApi(mSettings.NxtPercursoNextWin, _

@@ -345,8 +345,9 @@ Partial Public Class Expedicao
 
         If codResult = 0 Or codResult = -1 Then
             ' The reservation result replaces rResult, so the caller sees the reservation outcome
-            ' rather than the plain success of the move to picking.
-            If it.ReservaStkQuando = 2 Then
+            ' rather than the plain success of the move to picking. An order holds one reservation:
+            ' a second send to picking only changes the mode.
+            If it.ReservaStkQuando = 2 AndAlso (From t In mDbContexto.velvovo_ARM_EncEmExpTransf Where t.Encomenda = Encomenda).Count = 0 Then
                 ' reserva de stock
                 rResult = StockDaEncomendaFazerReserva(Encomenda, it)
             End If

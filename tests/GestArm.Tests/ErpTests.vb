@@ -62,6 +62,19 @@ Public Class ErpTests
         Assert.Equal(3, Reservas(1))
         Assert.Equal(1, Db.Valor("SELECT COUNT(*) FROM velvovo_ARM_EncEmExpTransf WHERE Encomenda = 1 AND TpDoc = 'RES'"))
         Assert.Equal("1,2,3", Db.Valor("SELECT GROUP_CONCAT(TransfLin ORDER BY Id) FROM velvovo_ARM_EncEmExpLines WHERE Encomenda = 1 AND QntTrf = QntNec"))
+
+        ' a refused cancel (the order already invoiced) leaves the reservation as it was
+        Db.Valor("UPDATE velvovo_ARM_Encomendas SET Estado = 6 WHERE Id = 1")
+        Assert.EndsWith("Encomenda não existe em expedição.", exped.EncomendaCancelar(1, 1).resMessage)
+        Assert.Equal(3, Reservas(1))
+        Db.Valor("UPDATE velvovo_ARM_Encomendas SET Estado = 2 WHERE Id = 1")
+        ' an annulment the ERP refuses keeps the order in expedition, with its lines
+        Db.Valor("UPDATE erp_utilizadores SET PASSWORD = REVERSE(PASSWORD)")
+        Assert.EndsWith("Erro ao iniciar API NEXT", exped.EncomendaCancelar(1, 1).resMessage)
+        Assert.Equal(3, Db.Valor("SELECT COUNT(*) FROM velvovo_ARM_EncEmExpLines WHERE Encomenda = 1"))
+        Assert.Equal(3, Reservas(1))
+        Db.Valor("UPDATE erp_utilizadores SET PASSWORD = REVERSE(PASSWORD)")
+
         Assert.Equal(CWExpResult.EnumResultType.success, exped.EncomendaCancelar(1, 1).resType)
         Assert.Equal(0, Reservas(1))
         Assert.Equal(0, Db.Valor("SELECT COUNT(*) FROM velvovo_ARM_EncEmExpTransf"))
@@ -70,6 +83,9 @@ Public Class ErpTests
         Db.Valor("UPDATE velvovo_ARM_Parametros SET ReservaStkSerie = '9'")
         Assert.Contains("Série 9 não existe", New ComWrappExpedicao().EncomendaEmExpedicaoSet(1, 2, "T01").resMessage)
         Assert.Equal(0, Db.Valor("SELECT COUNT(*) FROM velvovo_ARM_EncEmExpTransf"))
+        ' an order with no reservation is cancelled without the ERP
+        Db.Valor("UPDATE erp_utilizadores SET PASSWORD = REVERSE(PASSWORD)")
+        Assert.Equal(CWExpResult.EnumResultType.success, exped.EncomendaCancelar(1, 2).resType)
     End Sub
 
     <Fact>
@@ -79,6 +95,11 @@ Public Class ErpTests
         Assert.Equal(0, Reservas(2))
         Assert.Equal(CWExpResult.EnumResultType.success, exped.EncomendaEmRecolhaSet(1, 2, "T01", "", CWEnumModoRecolha.Documento).resType)
         Assert.Equal(2, Reservas(2))
+        ' a second send to picking changes the mode and reserves nothing more
+        Assert.Equal(CWExpResult.EnumResultType.success, exped.EncomendaEmRecolhaSet(1, 2, "T01", "", CWEnumModoRecolha.Artigo).resType)
+        Assert.Equal(1, Db.Valor("SELECT ModoRecolha FROM velvovo_ARM_Encomendas WHERE Id = 2"))
+        Assert.Equal(2, Reservas(2))
+        Assert.Equal(1, Db.Valor("SELECT COUNT(*) FROM velvovo_ARM_EncEmExpTransf WHERE Encomenda = 2"))
     End Sub
 
     <Fact>
