@@ -20,9 +20,11 @@ Partial Public Class Expedicao
 
         mLog.LogInfo("ArmConnector:StockDaEncomendaAnularReserva Inicio", mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
         Try
-            ' With no working record for the order there is nothing to annul, and no ERP session is
-            ' started.
-            If (From it In mDbContexto.velvovo_ARM_EncEmExpTransf Where it.Encomenda = Encomenda).Count = 0 Then Exit Try
+            Dim result = From it In mDbContexto.velvovo_ARM_EncEmExpTransf
+                            Where (it.Encomenda = Encomenda)
+            ' With no working record for the order, nothing is annulled, no ERP session is started
+            ' and the result stays success with an empty message.
+            If result.Count = 0 Then Exit Try
             MyNEXTconnection = New NxtBase(mLog, mSettings.NxtUserAlt, mSettings.NxtPassWordAlt, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 
             Dim mErro As Integer = MyNEXTconnection.IniciarApi(mSettings.NxtPercursoNextWin, _
@@ -42,24 +44,18 @@ Partial Public Class Expedicao
             With mDbContexto
                 Dim encomendaEmTrabalho As velvovo_ARM_EncEmExpTransf
 
-                Dim result = From it In .velvovo_ARM_EncEmExpTransf
-                                Where (it.Encomenda = Encomenda)
-                ' With no working record for the order, nothing is annulled and the result stays
-                ' success with an empty message.
-                If result.Count > 0 Then
-                    encomendaEmTrabalho = result.First
+                encomendaEmTrabalho = result.First
 
-                    ' The record is removed only after the ERP reports the annulment succeeded. A
-                    ' failed annulment leaves it in place.
-                    If MyNEXTconnection.DocumentoComercialAnular(encomendaEmTrabalho.TpDoc, encomendaEmTrabalho.NumDoc, encomendaEmTrabalho.Serie, encomendaEmTrabalho.Ano, resultado.resMessage) Then
-                        mDbContexto.velvovo_ARM_EncEmExpTransf.Remove(encomendaEmTrabalho)
-                        mDbContexto.SaveChanges()
-                    Else
-                        resultado.resType = ArmResult.EnumResultType.error
-                        Exit Try
-                    End If
-
+                ' The record is removed only after the ERP reports the annulment succeeded. A
+                ' failed annulment leaves it in place.
+                If MyNEXTconnection.DocumentoComercialAnular(encomendaEmTrabalho.TpDoc, encomendaEmTrabalho.NumDoc, encomendaEmTrabalho.Serie, encomendaEmTrabalho.Ano, resultado.resMessage) Then
+                    mDbContexto.velvovo_ARM_EncEmExpTransf.Remove(encomendaEmTrabalho)
+                    mDbContexto.SaveChanges()
+                Else
+                    resultado.resType = ArmResult.EnumResultType.error
+                    Exit Try
                 End If
+
             End With
         Catch ex As Exception
             resultado.resType = ArmResult.EnumResultType.error
