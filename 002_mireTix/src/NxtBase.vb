@@ -27,8 +27,8 @@ Public Class NxtBase
     Private mDisposed As Boolean = False
 
     Public Function ParamAplMoedaNacional() As String
-        ' Until IniciarApi creates the parameters object, fixed defaults are returned instead of
-        ' ERP settings.
+        ' Until IniciarApi creates the parameters object, and again after Terminar, fixed defaults
+        ' are returned instead of ERP settings.
         If IsNothing(mNxtParAplicacao) Then
             Return "EUR"
         Else
@@ -163,9 +163,12 @@ Public Class NxtBase
 
                         'Criar parametros da aplicação
                         mNxtParAplicacao = CreateNextApiObject("SageNGCOApi.ParametrosAplicacao")
-                        ' mInitialized stays False here, so Terminar and Dispose do nothing for
-                        ' this session.
+                        ' mInitialized stays False here, so the session that started is ended and
+                        ' released here rather than by Terminar or Dispose.
                         If IsNothing(mNxtParAplicacao) Then
+                            mNxtApi.Terminar()
+                            ReleaseObject(mNxtApi)
+                            mNxtApi = Nothing
                             iret = 2
                             sErrTxt = "Não foi possivel iniciar a Parametros da Aplicãção da API"
                         Else
@@ -205,6 +208,7 @@ Public Class NxtBase
 
                     ReleaseObject(mNxtApi)
                     ReleaseObject(mNxtParAplicacao)
+                    mNxtParAplicacao = Nothing
 
                     mInitialized = False
                     mLog.LogInfo("Next Api libertada Com exito ", mDebugActivo)
