@@ -211,6 +211,7 @@ Friend Class BlInventario
             resObj.resMessage = itmRes.resMessage
             resObj.resErrNum = 0
         Catch ex As Exception
+            resObj.resType = CWExpResult.EnumResultType.error
             resObj.resErrNum = ex.HResult
             resObj.resMessage = "BlInventario::ContagemDelete Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then
@@ -238,6 +239,7 @@ Friend Class BlInventario
             resObj.resMessage = itmRes.resMessage & "|" & dataresult.ToString
             resObj.resErrNum = iResult
         Catch ex As Exception
+            resObj.resType = CWExpResult.EnumResultType.error
             resObj.resErrNum = ex.HResult
             resObj.resMessage = "BlInventario::ContagemIntegrar Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then
@@ -295,6 +297,7 @@ Friend Class BlInventario
             resObj.resMessage = itmRes.resMessage
             resObj.resErrNum = 0
         Catch ex As Exception
+            resObj.resType = CWExpResult.EnumResultType.error
             resObj.resErrNum = ex.HResult
             resObj.resMessage = "BlInventario::PreparacaoCriar Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then
@@ -320,6 +323,7 @@ Friend Class BlInventario
             resObj.resMessage = itmRes.resMessage
             resObj.resErrNum = 0
         Catch ex As Exception
+            resObj.resType = CWExpResult.EnumResultType.error
             resObj.resErrNum = ex.HResult
             resObj.resMessage = "BlInventario::PreparacaoHeaderUpdate Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then
@@ -456,6 +460,7 @@ Friend Class BlInventario
             resObj.resMessage = itmRes.resMessage
             resObj.resErrNum = 0
         Catch ex As Exception
+            resObj.resType = CWExpResult.EnumResultType.error
             resObj.resErrNum = ex.HResult
             resObj.resMessage = "BlInventario::PreparacaoLinnhasUpdatePrCustoByArtigo Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then
@@ -481,6 +486,7 @@ Friend Class BlInventario
             resObj.resMessage = itmRes.resMessage
             resObj.resErrNum = 0
         Catch ex As Exception
+            resObj.resType = CWExpResult.EnumResultType.error
             resObj.resErrNum = ex.HResult
             resObj.resMessage = "BlInventario::PreparacaoLinhasGeraDocumento Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then
@@ -509,6 +515,7 @@ Friend Class BlInventario
             resObj.resMessage = itmRes.resMessage
             resObj.resErrNum = 0
         Catch ex As Exception
+            resObj.resType = CWExpResult.EnumResultType.error
             resObj.resErrNum = ex.HResult
             resObj.resMessage = "BlInventario::PreparacaoImportarPrcCusto Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then

@@ -102,7 +102,7 @@ Public Class CWLinhasEncomenda
     End Function
 
     ''' <summary>
-    ''' Moving past the last record sets Eof but leaves Bof as it was. The position still advances.
+    ''' Moving past the last record sets Eof but leaves Bof as it was. The position stops just past it.
     ''' </summary>
     Public Function MoveNext() As Boolean
         Start()
@@ -115,6 +115,7 @@ Public Class CWLinhasEncomenda
         Else
             m_RecActual += 1
             If m_RecActual > m_Lista.List.Count Then
+                m_RecActual = m_Lista.List.Count + 1
                 m_RecEof = True
                 MoveNext = False
             Else
@@ -135,6 +136,7 @@ Public Class CWLinhasEncomenda
         Else
             m_RecActual -= 1
             If m_RecActual < 1 Then
+                m_RecActual = 0
                 m_RecBof = True
                 MovePrevious = False
             Else

@@ -99,7 +99,7 @@ Public Class CWPackingList
     End Function
 
     ''' <summary>
-    ''' Moving past the last line sets Eof but leaves Bof as it was. The position still advances.
+    ''' Moving past the last line sets Eof but leaves Bof as it was. The position stops just past it.
     ''' </summary>
     Public Function MoveNext() As Boolean
         Start()
@@ -112,6 +112,7 @@ Public Class CWPackingList
         Else
             m_RecActual += 1
             If m_RecActual > m_Lista.List.Count Then
+                m_RecActual = m_Lista.List.Count + 1
                 m_RecEof = True
                 MoveNext = False
             Else
@@ -132,6 +133,7 @@ Public Class CWPackingList
         Else
             m_RecActual -= 1
             If m_RecActual < 1 Then
+                m_RecActual = 0
                 m_RecBof = True
                 MovePrevious = False
             Else

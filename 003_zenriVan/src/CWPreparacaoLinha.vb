@@ -82,15 +82,15 @@ Public Class CWPreparacaoLinha
         ArmDataCont = IIf(IsNothing(_ArmDataCont), #12/31/1899#, _ArmDataCont)
         Gerado = _Gerado
         DataGeracao = IIf(IsNothing(_DataGeracao), #12/31/1899#, _DataGeracao)
-        ' A null document type becomes an empty string. The numbers in this group fall back to 0.
+        ' A null document type or series becomes an empty string. The numbers in this group fall back to 0.
         IdNxtTpDoc = IIf(IsNothing(_IdNxtTpDoc), "", _IdNxtTpDoc)
-        IdNxtSerie = IIf(IsNothing(_IdNxtSerie), 0, _IdNxtSerie)
+        IdNxtSerie = IIf(IsNothing(_IdNxtSerie), "", _IdNxtSerie)
         IdNxtNumDoc = IIf(IsNothing(_IdNxtNumDoc), 0, _IdNxtNumDoc)
         IdNxtQueTpDoc = IIf(IsNothing(_IdNxtQueTpDoc), "", _IdNxtQueTpDoc)
-        IdNxtQueSerie = IIf(IsNothing(_IdNxtQueSerie), 0, _IdNxtQueSerie)
+        IdNxtQueSerie = IIf(IsNothing(_IdNxtQueSerie), "", _IdNxtQueSerie)
         IdNxtQueNumDoc = IIf(IsNothing(_IdNxtQueNumDoc), 0, _IdNxtQueNumDoc)
         IdNxtSobTpDoc = IIf(IsNothing(_IdNxtSobTpDoc), "", _IdNxtSobTpDoc)
-        IdNxtSobSerie = IIf(IsNothing(_IdNxtSobSerie), 0, _IdNxtSobSerie)
+        IdNxtSobSerie = IIf(IsNothing(_IdNxtSobSerie), "", _IdNxtSobSerie)
         IdNxtSobNumDoc = IIf(IsNothing(_IdNxtSobNumDoc), 0, _IdNxtSobNumDoc)
 
         ' A newly built line always reports success with an empty message.

@@ -16,9 +16,8 @@ Public Class InventarioHeader
         If _Fechada Then
             Me.DataFecho = _DataFecho
         Else
-            ' Open counts get this fixed placeholder text, converted to Date using the current
-            ' culture.
-            Me.DataFecho = "31-12-1899"
+            ' Open counts get this fixed placeholder date.
+            Me.DataFecho = #12/31/1899#
         End If
         Me.Fechada = _Fechada
         Me.Descricao = _Descricao
