@@ -32,6 +32,7 @@ Partial Public Class Expedicao
                 ErrorResult = ErrorResult & vbCrLf & "Inner : " & ex.InnerException.Message
             End If
             mLog.LogInfo(ErrorResult, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
 
         mLog.LogInfo("ConExpedição::RecolhaProximoArtGet Fim", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
@@ -59,6 +60,7 @@ Partial Public Class Expedicao
                 ErrorResult = ErrorResult & vbCrLf & "Inner : " & ex.InnerException.Message
             End If
             mLog.LogInfo(ErrorResult, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
 
         mLog.LogInfo("ConExpedição::RecolhaArtigoGet Fim", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
@@ -84,6 +86,7 @@ Partial Public Class Expedicao
                 ErrorResult = ErrorResult & vbCrLf & "Inner : " & ex.InnerException.Message
             End If
             mLog.LogInfo(ErrorResult, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
 
         mLog.LogInfo("ConExpedição::RecolhaArtigosGet Fim", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
@@ -107,6 +110,7 @@ Partial Public Class Expedicao
                 ErrorResult = ErrorResult & vbCrLf & "Inner : " & ex.InnerException.Message
             End If
             mLog.LogInfo(ErrorResult, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
 
         mLog.LogInfo("ConExpedição::RecolhaArtigosGetEx Fim", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
@@ -165,6 +169,7 @@ Partial Public Class Expedicao
                 ErrorResult = ErrorResult & vbCrLf & "Inner : " & ex.InnerException.Message
             End If
             mLog.LogInfo(ErrorResult, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
 
         mLog.LogInfo("ConExpedição::SeparacaoQuantidadeSet Fim", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
@@ -197,6 +202,7 @@ Partial Public Class Expedicao
                 ErrorResult = ErrorResult & vbCrLf & "Inner : " & ex.InnerException.Message
             End If
             mLog.LogInfo(ErrorResult, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
 
         mLog.LogInfo("ConExpedição::SeparacaoProximoArtGet Fim", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
@@ -219,6 +225,7 @@ Partial Public Class Expedicao
                 ErrorResult = ErrorResult & vbCrLf & "Inner : " & ex.InnerException.Message
             End If
             mLog.LogInfo(ErrorResult, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
 
         mLog.LogInfo("ConExpedição::SeparacaoArtigoGet Fim", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
@@ -242,6 +249,7 @@ Partial Public Class Expedicao
                 ErrorResult = ErrorResult & vbCrLf & "Inner : " & ex.InnerException.Message
             End If
             mLog.LogInfo(ErrorResult, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
 
         mLog.LogInfo("ConExpedição::SeparacaoArtigosGet Fim", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
@@ -254,7 +262,7 @@ Partial Public Class Expedicao
     ''' ArmResult.
     ''' </summary>
     Public Function SeparacaoTotalSet(ByVal UtilizadorId As Integer, ByVal Terminal As String, ByVal EncomendaId As Integer) As ArmResult
-        ' Starts as success with an empty message, and only a nonzero RESULT code changes it.
+        ' Starts as success with an empty message; a nonzero RESULT code or an exception changes it.
         Dim ArmRes = New ArmResult(ArmResult.EnumResultType.success, "")
         ' The name must match the procedure's output parameter, or RESULT is never filled.
         Dim pResultado As New ObjectParameter("RESULT", 0)
@@ -282,6 +290,8 @@ Partial Public Class Expedicao
                 ErrorResult = ErrorResult & vbCrLf & "Inner : " & ex.InnerException.Message
             End If
             mLog.LogInfo(ErrorResult, EventLogEntryType.Error, 0, True)
+            ArmRes.resMessage = ErrorResult
+            ArmRes.resType = ArmResult.EnumResultType.error
         End Try
 
         mLog.LogInfo("ConExpedição::SeparacaoTotalSet Fim", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)

@@ -19,8 +19,8 @@ Partial Public Class Expedicao
                          Where it.Id = linId
                          Select it)
 
-            ' The method returns Nothing both when no line matches and when the query throws. The
-            ' error only reaches the log.
+            ' The method returns Nothing when no line matches. A failed query is logged and passed
+            ' on.
             If query1.Count > 0 Then
                 enc = query1.First
             End If
@@ -33,6 +33,7 @@ Partial Public Class Expedicao
                 stError = stError & vbNewLine & "Inner : " & ex.InnerException.Message
             End If
             mLog.LogInfo(stError, EventLogEntryType.Error, 0, True)
+            Throw
         Finally
 
         End Try

@@ -9,7 +9,7 @@ Partial Public Class Expedicao
     ''' <summary>
     ''' Marks the order ready only if no line has QntRec greater than QntSep. Every offending line
     ''' adds its own message, so the caller sees all of them, not just the first. Database
-    ''' exceptions are logged here and not placed in the result.
+    ''' exceptions are logged here and returned in the result.
     ''' </summary>
     Public Function EncomendaProntaSet(ByVal UtilizadorId As Integer, ByVal Terminal As String, ByVal EncomendaId As Integer) As ArmResult
         Dim result As New ArmResult(ArmResult.EnumResultType.success)
@@ -56,6 +56,7 @@ Partial Public Class Expedicao
                 msgerro = msgerro & vbNewLine & "Inner : " & ex.InnerException.Message
             End If
             mLog.LogInfo(msgerro, EventLogEntryType.Error, 0, True)
+            result = New ArmResult(ArmResult.EnumResultType.error, msgerro)
         End Try
 
         mLog.LogInfo("ConExpedição::EncomendaProntaSet Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
@@ -76,6 +77,7 @@ Partial Public Class Expedicao
                 msgerro = msgerro & vbNewLine & "Inner : " & ex.InnerException.Message
             End If
             mLog.LogInfo(msgerro, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
 
         mLog.LogInfo("ConExpedição::EncomendasHistoricoGet Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
@@ -96,6 +98,7 @@ Partial Public Class Expedicao
                 msgerro = msgerro & vbNewLine & "Inner : " & ex.InnerException.Message
             End If
             mLog.LogInfo(msgerro, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
 
         mLog.LogInfo("ConExpedição::EncomendasHistoricoConfGet Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
@@ -117,6 +120,7 @@ Partial Public Class Expedicao
                 msgerro = msgerro & vbNewLine & "Inner : " & ex.InnerException.Message
             End If
             mLog.LogInfo(msgerro, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
 
         mLog.LogInfo("ConExpedição::EncomendasHistoricoRupturasGet Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
@@ -136,6 +140,7 @@ Partial Public Class Expedicao
                 msgerro = msgerro & vbNewLine & "Inner : " & ex.InnerException.Message
             End If
             mLog.LogInfo(msgerro, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
 
         mLog.LogInfo("ConExpedição::EncomendasLinhasConferenciaGet Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
@@ -157,6 +162,7 @@ Partial Public Class Expedicao
                 msgerro = msgerro & vbNewLine & "Inner : " & ex.InnerException.Message
             End If
             mLog.LogInfo(msgerro, EventLogEntryType.Error, 0, True)
+            result = New ArmResult(ArmResult.EnumResultType.error, msgerro)
         End Try
 
         mLog.LogInfo("ConExpedição::EncomendaConvertidaSet Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))

@@ -96,6 +96,7 @@ Partial Public Class Expedicao
             errText = "ConExpedição::EncomendasNaoSatisfeitasGet Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then errText = errText & vbNewLine & "Inner : " & ex.InnerException.Message
             mLog.LogInfo(errText, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
         mLog.LogInfo("ConExpedição::EncomendasNaoSatisfeitasGet Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
 
@@ -120,6 +121,7 @@ Partial Public Class Expedicao
             errText = "ConExpedição::EncomendasParaPackingListGet Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then errText = errText & vbNewLine & "Inner : " & ex.InnerException.Message
             mLog.LogInfo(errText, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
         mLog.LogInfo("ConExpedição::EncomendasParaPackingListGet Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
 
@@ -136,8 +138,8 @@ Partial Public Class Expedicao
     ''' <param name="dataprevista">Data de entrega prevista (expedição, não entrega)</param>
     ''' <param name="userId">Utilizador</param>
     Public Function EncomendaPropriedadesSet(ByVal encId As Integer, ByVal prioridadeId As Integer, ByVal estadoId As Integer, dataprevista As Date, ByVal userId As Integer, ByVal obs As String) As ArmResult
-        ' The result starts as success with an empty message and is changed only when the
-        ' procedure returns an error code.
+        ' The result starts as success with an empty message and is changed when the procedure
+        ' returns an error code or throws.
         Dim rResult As meldeLin.ArmResult = New meldeLin.ArmResult(ArmResult.EnumResultType.success, "")
 
         Dim resCode As Integer = 0
@@ -156,6 +158,8 @@ Partial Public Class Expedicao
             errText = "ConExpedição::EncomendaPropriedadesSet Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then errText = errText & vbNewLine & "Inner : " & ex.InnerException.Message
             mLog.LogInfo(errText, EventLogEntryType.Error, 0, True)
+            rResult.resMessage = errText
+            rResult.resType = ArmResult.EnumResultType.error
         End Try
         mLog.LogInfo("ConExpedição::EncomendaPropriedadesSet Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
 
@@ -178,6 +182,7 @@ Partial Public Class Expedicao
             errText = "ConExpedição::EncomendaPropriedadesGet Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then errText = errText & vbNewLine & "Inner : " & ex.InnerException.Message
             mLog.LogInfo(errText, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
         mLog.LogInfo("ConExpedição::EncomendaPropriedadesGet Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
 
@@ -206,6 +211,7 @@ Partial Public Class Expedicao
             errText = "ConExpedição::EncomendaPercSatisfacaoGet Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then errText = errText & vbNewLine & "Inner : " & ex.InnerException.Message
             mLog.LogInfo(errText, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
         mLog.LogInfo("ConExpedição::EncomendaPercSatisfacaoGet Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
 
@@ -234,6 +240,7 @@ Partial Public Class Expedicao
             errText = "ConExpedição::EncomendasBoasParaExpedicaoGet Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then errText = errText & vbNewLine & "Inner : " & ex.InnerException.Message
             mLog.LogInfo(errText, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
         mLog.LogInfo("ConExpedição::EncomendasBoasParaExpedicaoGet Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
 
@@ -256,6 +263,7 @@ Partial Public Class Expedicao
             errText = "ConExpedição::EncomendasBoasParaRecolhaoGet Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then errText = errText & vbNewLine & "Inner : " & ex.InnerException.Message
             mLog.LogInfo(errText, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
         mLog.LogInfo("ConExpedição::EncomendasBoasParaRecolhaoGet Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
 
@@ -377,6 +385,7 @@ Partial Public Class Expedicao
             errText = "ConExpedição::EncomendasEmRecolhaGet Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then errText = errText & vbNewLine & "Inner : " & ex.InnerException.Message
             mLog.LogInfo(errText, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
         mLog.LogInfo("ConExpedição::EncomendasEmRecolhaGet Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
 
@@ -399,6 +408,7 @@ Partial Public Class Expedicao
             errText = "ConExpedição::EncomendasEmExpedicaoGet Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then errText = errText & vbNewLine & "Inner : " & ex.InnerException.Message
             mLog.LogInfo(errText, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
         mLog.LogInfo("ConExpedição::EncomendasEmExpedicaoGet Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
 
@@ -421,6 +431,7 @@ Partial Public Class Expedicao
             errText = "ConExpedição::EncomendasArtigosEmExpedicaoGet Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then errText = errText & vbNewLine & "Inner : " & ex.InnerException.Message
             mLog.LogInfo(errText, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
         mLog.LogInfo("ConExpedição::EncomendasArtigosEmExpedicaoGet Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
 
@@ -442,6 +453,7 @@ Partial Public Class Expedicao
             errText = "ConExpedição::EncomendasProntasGet Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then errText = errText & vbNewLine & "Inner : " & ex.InnerException.Message
             mLog.LogInfo(errText, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
         mLog.LogInfo("ConExpedição::EncomendasProntasGet Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
 
@@ -463,6 +475,7 @@ Partial Public Class Expedicao
             errText = "ConExpedição::EncomendasEmSeparacaoGet Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then errText = errText & vbNewLine & "Inner : " & ex.InnerException.Message
             mLog.LogInfo(errText, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
         mLog.LogInfo("ConExpedição::EncomendasEmSeparacaoGet Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
 
@@ -484,13 +497,14 @@ Partial Public Class Expedicao
         Try
             ' New Decimal(Double) keeps at most 15 significant digits. For example,
             ' 1.123456789012345678 is stored as 1.12345678901235. A value outside the Decimal
-            ' range throws OverflowException, which is caught and logged by the handler below.
+            ' range throws OverflowException, which the handler below logs and passes on.
             result = mDbContexto.velvovo_ARM_RecolhaQuantidade_Set(UtilizadorId, Terminal, EncomendaId, CodArtigo, New Decimal(Quantidade))
 
         Catch ex As Exception
             errText = "ConExpedição::RecolhaQuantidadeSet Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then errText = errText & vbNewLine & "Inner : " & ex.InnerException.Message
             mLog.LogInfo(errText, EventLogEntryType.Error, 0, True)
+            Throw
         End Try
         mLog.LogInfo("ConExpedição::RecolhaQuantidadeSet Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
 

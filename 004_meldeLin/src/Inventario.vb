@@ -214,6 +214,10 @@ Public Class Inventario
             If existeRegisto Then gl_dbContexto.SaveChanges()
 
         Catch ex As Exception
+            ' Removals queued before the failing entry are taken back, so no later save deletes them.
+            For Each queued In gl_dbContexto.ChangeTracker.Entries(Of brameRel.velvovo_ARM_InvContagem)().Where(Function(e) e.State = System.Data.Entity.EntityState.Deleted).ToList()
+                queued.State = System.Data.Entity.EntityState.Unchanged
+            Next
             r.resType = ArmResult.EnumResultType.error
             r.resMessage = "Problemas em ContagemDelete." & vbNewLine & ex.Message
 
@@ -304,6 +308,9 @@ Public Class Inventario
                 Next
                 vResMsg &= vbNewLine & vbNewLine
             Next
+            ' The refused values are taken back, so later saves on this object are not refused again.
+            gl_dbContexto.Entry(Header).CurrentValues.SetValues(gl_dbContexto.Entry(Header).OriginalValues)
+            gl_dbContexto.Entry(Header).State = System.Data.Entity.EntityState.Unchanged
             resfinal.resType = ArmResult.EnumResultType.error
             resfinal.resMessage = "Problemas ao alterar preparação. " & vbNewLine & vResMsg
             mLog.LogInfo(resfinal.resMessage, True)
@@ -480,8 +487,13 @@ Public Class Inventario
                 ' what gets stored for it. listIds selects the same lines that were read for the
                 ' documents.
                 If rlocal.resType = ArmResult.EnumResultType.success Then
-                    Dim result As Integer = gl_dbContexto.velvovo_ARM_InventarioLinhasGerados_Set(idPreparacao, listIds, DocAcerto.Tipo, DocAcerto.Numero, DocAcerto.Serie, DocZerarStockQuebras.Tipo, DocZerarStockQuebras.Numero, DocZerarStockQuebras.Serie, DocZerarStockSobras.Tipo, DocZerarStockSobras.Numero, DocZerarStockSobras.Serie)
-                Else
+                    Try
+                        Dim result As Integer = gl_dbContexto.velvovo_ARM_InventarioLinhasGerados_Set(idPreparacao, listIds, DocAcerto.Tipo, DocAcerto.Numero, DocAcerto.Serie, DocZerarStockQuebras.Tipo, DocZerarStockQuebras.Numero, DocZerarStockQuebras.Serie, DocZerarStockSobras.Tipo, DocZerarStockSobras.Numero, DocZerarStockSobras.Serie)
+                    Catch ex As Exception
+                        rlocal = New ArmResult(ArmResult.EnumResultType.error, "Problemas em PreparacaoLinhasGeraDocumento." & vbNewLine & ex.Message)
+                    End Try
+                End If
+                If rlocal.resType <> ArmResult.EnumResultType.success Then
                     ' On failure, only documents whose key received a Tipo were finalized, so only
                     ' those are deleted. A step that found no lines leaves its key empty and is
                     ' skipped. A failed delete appends its message and does not stop the other
@@ -519,6 +531,7 @@ Public Class Inventario
             If Not (IsNothing(ex.InnerException)) Then
                 rlocal.resMessage &= vbNewLine & "Inner : " & ex.InnerException.Message
             End If
+            mNxtApi.Terminar()
             mLog.LogInfo("ConnInventario::PreparacaoLinhasGeraDocumento Erro " & rlocal.resMessage, EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
         End Try
         mLog.LogInfo("ConnInventario::PreparacaoLinhasGeraDocumento Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))

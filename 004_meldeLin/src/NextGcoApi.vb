@@ -203,6 +203,9 @@ Public Class NextGcoApi
                         '*********************************************************************************
                         mNxtParAplicacao = CreateNextApiObject("SageNGCOApi.ParametrosAplicacao") '*******  SAGE API - Inicializa componente ******************************************************************
                         If IsNothing(mNxtParAplicacao) Then
+                            mNxtApi.Terminar()
+                            releaseObject(mNxtApi)
+                            mNxtApi = Nothing
                             IniciarApi = 2
                             sMsgErro = "Não foi possivel iniciar a Parametros da Aplicãção da API"
 

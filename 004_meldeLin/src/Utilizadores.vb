@@ -61,7 +61,7 @@ Public Class Utilizadores
         mLog.LogInfo("ArmConnector:GetAll Inicio", mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
         Dim MSG As String
         Try
-            mDbContexto.Database.Connection.Open()
+            If mDbContexto.Database.Connection.State <> ConnectionState.Open Then mDbContexto.Database.Connection.Open()
         Catch ex As Exception
             MSG = "ArmConnector:GetAll Erro " & ex.Message
             If Not (IsNothing(ex.InnerException)) Then
@@ -79,6 +79,7 @@ Public Class Utilizadores
                     "Inner : " & ex.InnerException.Message
             End If
             mLog.LogInfo(MSG, Diagnostics.EventLogEntryType.Error, 0, True)
+            Throw
         End Try
         GetAll = lista.ToList
     End Function

@@ -61,8 +61,8 @@ Public Class WinLogger
         If Escreve Then
             Try
                 Dim stack As StackTrace = New StackTrace(ex, True)
-                Dim NomeFicheiro As String = stack.GetFrame(stack.FrameCount - 1).GetFileName()
-                Dim NumLinha As Integer = stack.GetFrame(stack.FrameCount - 1).GetFileLineNumber()
+                Dim NomeFicheiro As String = stack.GetFrame(0).GetFileName()
+                Dim NumLinha As Integer = stack.GetFrame(0).GetFileLineNumber()
                 Info("Erro em: " + NomeFicheiro + " Linha:" + NumLinha.ToString + " Descrição: " + ex.Message)
             Catch exc As Exception
                 Info(ex.Message)

@@ -23,6 +23,7 @@ Public Class Settings
     Private mVelvovoPasswordApiNextAlt As String = ""
 
     Private mVelvovoPercursoLogNext As String = ""
+    Private mVelvovoPercursoImagens As String = ""
 
     Private mVelvovoUserSql As String = ""
     Private mVelvovoPasswordSql As String = ""
@@ -116,6 +117,12 @@ Public Class Settings
     ReadOnly Property NxtPercursoLog As String
         Get
             Return Me.mVelvovoPercursoLogNext
+        End Get
+    End Property
+
+    ReadOnly Property NxtPercursoImagens As String
+        Get
+            Return Me.mVelvovoPercursoImagens
         End Get
     End Property
 
@@ -344,7 +351,7 @@ Public Class Settings
                         ' "D:\Img". A line with no "=" gives an empty value.
                         aTokens = Split(sLinha, "=")
                         sCmd = Trim(aTokens(0))
-                        sValue = IIf(UBound(aTokens) < 1, "", Trim(aTokens(1)))
+                        sValue = If(UBound(aTokens) < 1, "", Trim(aTokens(1)))
                         sValue = Trim(sValue)
 
                         ' The command is matched without regard to case, and a later matching line
@@ -364,6 +371,7 @@ Public Class Settings
                 ' value is left unchanged.
                 sPercursoFinal = IIf(Right(sPercursoFinal, 1) = "\", sPercursoFinal, sPercursoFinal & "\") + Me.mVelvovoEmpresaNext + cNextSufixoPercImg
             End If
+            Me.mVelvovoPercursoImagens = sPercursoFinal
 
         Catch ex As Exception
 

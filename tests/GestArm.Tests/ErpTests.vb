@@ -81,8 +81,14 @@ Public Class ErpTests
 
         ' an ERP refusal comes back with the ERP's text
         Db.Valor("UPDATE velvovo_ARM_Parametros SET ReservaStkSerie = '9'")
-        Assert.Contains("Série 9 não existe", New ComWrappExpedicao().EncomendaEmExpedicaoSet(1, 2, "T01").resMessage)
+        Dim outro As New ComWrappExpedicao()
+        Assert.Contains("Série 9 não existe", outro.EncomendaEmExpedicaoSet(1, 2, "T01").resMessage)
         Assert.Equal(0, Db.Valor("SELECT COUNT(*) FROM velvovo_ARM_EncEmExpTransf"))
+        ' and a later save on that object writes no transfer of the refused reservation
+        Dim extra = outro.SeparacaoLinhaExtraAlocar()
+        extra.Encomenda = 2 : extra.Artigo = "ART04"
+        outro.SeparacaoLinhaExtraSave(extra)
+        Assert.Equal(0, Db.Valor("SELECT COUNT(*) FROM velvovo_ARM_EncEmExpLines WHERE Encomenda = 2 AND TransfLin > 0"))
         ' an order with no reservation is cancelled without the ERP
         Db.Valor("UPDATE erp_utilizadores SET PASSWORD = REVERSE(PASSWORD)")
         Assert.Equal(CWExpResult.EnumResultType.success, exped.EncomendaCancelar(1, 2).resType)

@@ -46,6 +46,8 @@ Public Class ExpedicaoTests
         Dim enc = exped.EncomendaPropriedadesGet(1, 1)
         Assert.Equal({"2", "Urgente", "7", "Suspensa", "2026-12-20", "Frágil"}, {CStr(enc.Prioridade), enc.PrioridadeNome, CStr(enc.Estado), enc.EstadoNome, enc.DataPrevista, enc.Observacoes})
         Assert.Equal("Encomenda não existe.", exped.EncomendaPropriedadesGet(1, 99).resMessage)
+        ' a state that does not exist is refused
+        Assert.Equal(Erro, exped.EncomendaPropriedadesSet(1, 1, 2, 99, "20-12-2026", "").resType)
         Assert.True(exped.EncomendaAprovadaGet(1, 1))
         Assert.False(exped.EncomendaAprovadaGet(1, 8))
         Assert.Equal(100.0, exped.EncomendaPercSatisfacaoGet(1, 1))

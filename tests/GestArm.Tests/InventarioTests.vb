@@ -57,6 +57,9 @@ Public Class InventarioTests
         ' a text id fails the whole list: nothing is removed
         Assert.Equal(Erro, inv.ContagemDelete("1,x").resType)
         Assert.Equal(4, inv.ContagensNaoIntegradas().Lst.Count)
+        ' nor by a later delete on the same object
+        Assert.Equal(Sucesso, inv.ContagemDelete("4").resType)
+        Assert.Equal("1,2,3", Ids(inv.ContagensNaoIntegradas().Lst))
     End Sub
 
     <Fact>

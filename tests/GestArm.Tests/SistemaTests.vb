@@ -117,6 +117,13 @@ Public Class SistemaTests
         Assert.Equal("gestarm", sis.BdUserId())
         Assert.Equal("gestarm", sis.BdUserPassword())
         Assert.StartsWith("metadata=res://*/GestArmModel.csdl|res://*/GestArmModel.ssdl|res://*/GestArmModel.msl;provider=System.Data.SqlClient;", sis.BdConnectionGet())
+        ' the image folder comes from next.win in the ERP's folder, past lines without "="
+        IO.File.WriteAllText("next.win", "[Geral]" & vbCrLf & "PercImgWeb = D:\Img" & vbCrLf)
+        Try
+            Assert.Equal("D:\Img\DEMO_ARTG\", New meldeLin.Settings().NxtPercursoImagens)
+        Finally
+            IO.File.Delete("next.win")
+        End Try
     End Sub
 
 End Class
