@@ -253,8 +253,7 @@ Partial Public Class Expedicao
 
             mLog.LogInfo(String.Format("ArmConnector:StockDaEncomendaFazerReserva  Finalizar Documento Inicio"), mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
             Dim reservado As New velvovo_ARM_EncEmExpTransf
-            ' On failure nothing is added to EncEmExpTransf, no pending changes are saved and
-            ' Finally puts the order rows back as they were read.
+            ' On failure nothing is added to EncEmExpTransf and no pending changes are saved.
             If Not _nxtBase.DocumentoComercialFinalizar(objCOM_DocComercialMig, 1, True, res.resMessage) Then
                 res.resType = ArmResult.EnumResultType.error
             Else
@@ -282,17 +281,19 @@ Partial Public Class Expedicao
 
             ' Finally also runs on the early returns above, so the API session is terminated and
             ' disposed on every path.
+            If Not IsNothing(_nxtBase) Then
+                _nxtBase.ReleaseObject(objCOM_DocComercialMig)
+                _nxtBase.Terminar()
+                _nxtBase.Dispose()
+            End If
+
+            ' When the reservation failed, the QntTrf and TransfLin set on the order rows are
+            ' taken back, so no later save on this context writes them.
             If res.resType = ArmResult.EnumResultType.error Then
                 For Each lin In mDbContexto.ChangeTracker.Entries(Of velvovo_ARM_EncEmExpLines)().Where(Function(e) e.State = System.Data.Entity.EntityState.Modified).ToList()
                     lin.CurrentValues.SetValues(lin.OriginalValues)
                     lin.State = System.Data.Entity.EntityState.Unchanged
                 Next
-            End If
-
-            If Not IsNothing(_nxtBase) Then
-                _nxtBase.ReleaseObject(objCOM_DocComercialMig)
-                _nxtBase.Terminar()
-                _nxtBase.Dispose()
             End If
         End Try
 
