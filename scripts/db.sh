@@ -20,4 +20,4 @@ if [ "$1" != "--reload" ]; then
 fi
 
 mysql -h "$HOST" -u "$USR" -p"$PASS" -e "DROP DATABASE IF EXISTS \`$DB\`; CREATE DATABASE \`$DB\` CHARACTER SET utf8mb4 COLLATE utf8mb4_general_ci;"
-cat 001_brameRel/sql/schema.sql stubs/erp/schema.sql $(ls 001_brameRel/sql/*.sql | grep -v schema.sql) stubs/erp/sample.sql | mysql --default-character-set=utf8mb4 -h "$HOST" -u "$USR" -p"$PASS" "$DB"
+cat brameRel/sql/schema.sql stubs/erp/schema.sql $(ls brameRel/sql/*.sql | grep -v schema.sql) stubs/erp/sample.sql | mysql --default-character-set=utf8mb4 -h "$HOST" -u "$USR" -p"$PASS" "$DB"
