@@ -1,4 +1,4 @@
-Partial Public Class velvovo_ARM_Series_Get_Result1
+Partial Public Class velvovo_ARM_Series_Get_Result
     ''' <summary>
     ''' Properties map by name to the stored query's result columns, so renaming one breaks
     ''' materialization.
