@@ -441,16 +441,6 @@ Public Class GestArmEntities
         Return DirectCast(Me, IObjectContextAdapter).ObjectContext.ExecuteFunction("velvovo_ARM_PrepEncomendaConvertida_Set", tPDOCParameter, sERIEParameter, aNOParameter, nUMDOCParameter)
     End Function
 
-    ''' <summary>
-    ''' This calls a different procedure from velvovo_ARM_SeparacaoLinhasSatisfeitas_Get, even
-    ''' though it has the same signature and output parameters. Choose between them by procedure
-    ''' name, because the compiler cannot catch a mix-up.
-    ''' </summary>
-    Public Overridable Function velvovo_ARM_SeparacaoLinhasSatisfeitas_Get1(eNCOMENDA As Nullable(Of Integer), nUMLIN As ObjectParameter, nUMLINSAT As ObjectParameter) As Integer
-        Dim eNCOMENDAParameter As ObjectParameter = If(eNCOMENDA.HasValue, New ObjectParameter("ENCOMENDA", eNCOMENDA), New ObjectParameter("ENCOMENDA", GetType(Integer)))
-        Return DirectCast(Me, IObjectContextAdapter).ObjectContext.ExecuteFunction("velvovo_ARM_SeparacaoLinhasSatisfeitas_Get1", eNCOMENDAParameter, nUMLIN, nUMLINSAT)
-    End Function
-
     Public Overridable Function velvovo_ARM_InventarioContagem_Get(integrado As Nullable(Of Integer)) As ObjectResult(Of velvovo_ARM_InventarioContagem_Get_Result)
         Dim integradoParameter As ObjectParameter = If(integrado.HasValue, New ObjectParameter("Integrado", integrado), New ObjectParameter("Integrado", GetType(Integer)))
         Return DirectCast(Me, IObjectContextAdapter).ObjectContext.ExecuteFunction(Of velvovo_ARM_InventarioContagem_Get_Result)("velvovo_ARM_InventarioContagem_Get", integradoParameter)

@@ -354,7 +354,7 @@ Partial Public Class Expedicao
         mLog.LogInfo("ConExpedição::SeparacaoPercentagemLinhasGet Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 
         Try
-            pRetorno = mDbContexto.velvovo_ARM_SeparacaoLinhasSatisfeitas_Get1(EncomendaId, NumLin, NumLinSat)
+            pRetorno = mDbContexto.velvovo_ARM_SeparacaoLinhasSatisfeitas_Get(EncomendaId, NumLin, NumLinSat)
             ' The output parameter values are Objects and are compared and divided late-bound.
             ' With no lines the percentage stays 0.
             If NumLin.Value <> 0 Then
