@@ -204,7 +204,7 @@ Public Class NxtBase
                 Try
                     ' The Terminar return code is ignored. If it throws, the objects aren't
                     ' released and mInitialized stays True, so a later call tries again.
-                    Dim iret As Long = mNxtApi.Terminar
+                    mNxtApi.Terminar()
 
                     ReleaseObject(mNxtApi)
                     ReleaseObject(mNxtParAplicacao)
@@ -256,7 +256,7 @@ Public Class NxtBase
         Return bRet
     End Function
     Public Function DocumentoComercialFinalizar(oDoc As Object, iOrigem As Integer, bCriar As Boolean, ByRef sMsg As String) As Boolean
-        Dim lRet As Boolean = False
+        Dim bRet As Boolean = False
 
         Try
             ' Origem is set before Validar. Inserir or Alterar runs only if validation returns 0,
@@ -275,12 +275,12 @@ Public Class NxtBase
                 sMsg = "Erro ao finalizar documento comercial " & oDoc.UltimaMensagem
             Else
                 sMsg = ""
-                lRet = True
+                bRet = True
             End If
         Catch ex As Exception
             sMsg = "Erro ao finalizar documento. Erro " & ex.Message
         End Try
-        Return lRet
+        Return bRet
     End Function
     Public Sub ReleaseObject(obj As Object)
         Try
@@ -371,7 +371,6 @@ Public Class NxtBase
             End If
         Catch ex As Exception
             mLog.LogInfo("Erro ao ler diagnostico da API " & sFilePath & "Mensagem " & ex.Message & " Erro Nº --->" & ex.HResult.ToString() & "<--", EventLogEntryType.Error, WinLogger.LogEvent.Errorinternal, True)
-        Finally
         End Try
 
     End Sub
