@@ -191,7 +191,7 @@ Friend Class CwExpedicaoBusinessLogic
 
 #End Region
 
-    Public Function EstadoEmcomendas() As EstadoEncomendasList
+    Public Function EstadoEncomendas() As EstadoEncomendasList
         Dim Results As EstadoEncomendasList = New EstadoEncomendasList
         Dim Records As List(Of brameRel.velvovo_ARM_EstadoEncomendas)
         Dim Item As brameRel.velvovo_ARM_EstadoEncomendas
@@ -209,7 +209,7 @@ Friend Class CwExpedicaoBusinessLogic
         Return Results
     End Function
 
-    Public Function PrioridadeEmcomendas() As PrioridadeEncomendasList
+    Public Function PrioridadeEncomendas() As PrioridadeEncomendasList
         Dim Results As PrioridadeEncomendasList = New PrioridadeEncomendasList
         Dim Records As List(Of brameRel.velvovo_ARM_PrioridadeEncomendas)
         Dim Item As brameRel.velvovo_ARM_PrioridadeEncomendas
