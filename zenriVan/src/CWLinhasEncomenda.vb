@@ -35,7 +35,7 @@ Public Class CWLinhasEncomenda
     Public Sub New()
         m_Bl = New CwExpedicaoBusinessLogic
         m_Encomenda = -1
-        m_Lista = CType(Nothing, EncomendaLinhasList)
+        m_Lista = Nothing
         m_RecActual = -1
         m_RecEof = True
         m_RecBof = True

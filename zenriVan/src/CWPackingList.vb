@@ -32,7 +32,7 @@ Public Class CWPackingList
     Public Sub New()
         m_Bl = New CwExpedicaoBusinessLogic
         m_Encomenda = -1
-        m_Lista = CType(Nothing, PackingListLinhaList)
+        m_Lista = Nothing
         m_RecActual = -1
         m_RecEof = True
         m_RecBof = True
