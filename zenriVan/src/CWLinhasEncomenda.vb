@@ -59,10 +59,8 @@ Public Class CWLinhasEncomenda
     ''' outside 1 to Count.
     ''' </summary>
     Public Function ItemActual() As EncomendaLinha
-        Dim Item As EncomendaLinha = Nothing
         Start()
-        Item = CType(m_Lista.List(m_RecActual), EncomendaLinha)
-        Return Item
+        Return CType(m_Lista.List(m_RecActual), EncomendaLinha)
     End Function
 
     Public Function Eof() As Boolean

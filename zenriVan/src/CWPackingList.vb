@@ -56,10 +56,8 @@ Public Class CWPackingList
     ''' outside 1 to Count.
     ''' </summary>
     Public Function ItemActual() As PackingListLinha
-        Dim Item As PackingListLinha = Nothing
         Start()
-        Item = CType(m_Lista.List(m_RecActual), PackingListLinha)
-        Return Item
+        Return CType(m_Lista.List(m_RecActual), PackingListLinha)
     End Function
 
     Public Function Eof() As Boolean
@@ -199,14 +197,12 @@ Public Class CWPackingList
     Public Function LineAdd(ByVal Encomenda As Integer, ByVal EncLinha As Integer, ByVal artigo As String, ByVal nome As String,
       ByVal codbarras As String, ByVal factor As Double, ByVal unidades As Double, ByVal caixas As Integer,
        ByVal paletes As String, ByVal ordem As Integer) As Integer
-        LineAdd = 0
         ' CType narrows the Long result to Integer and throws OverflowException when it does not
         ' fit.
         LineAdd = CType(m_Bl.PackingListLineAdd(Encomenda, EncLinha, artigo, nome, codbarras, factor, unidades, caixas, paletes, ordem), Integer)
     End Function
 
     Public Function LineDel(lineId As Integer) As Integer
-        LineDel = 0
         LineDel = CType(m_Bl.PackingListLineDel(lineId), Integer)
     End Function
 
@@ -217,7 +213,6 @@ Public Class CWPackingList
     Public Function LineUpd(lineId As Integer, ByVal Encomenda As Integer, ByVal EncLinha As Integer, ByVal artigo As String, ByVal nome As String,
       ByVal codbarras As String, ByVal factor As Double, ByVal unidades As Double, ByVal caixas As Integer,
        ByVal paletes As String, ByVal ordem As Integer) As Integer
-        LineUpd = 0
         LineUpd = CType(m_Bl.PackingListLineUpd(lineId, Encomenda, EncLinha, artigo, nome, codbarras, factor, unidades, caixas, paletes, ordem), Integer)
     End Function
 
