@@ -1259,7 +1259,6 @@ Friend Class BlExpedicao
     Public Function EncomendaEmConferenciaTerminadaGet(ByVal EncomendaId As Integer) As Boolean
         Dim bret As Boolean
         Dim res As New CWExpResult(CWExpResult.EnumResultType.success, "", 0)
-        Dim lst As New Collection()
 
         mLog.LogInfo("BlExpedição::EncomendaEmConferenciaTerminadaGet Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.Trace)
 

@@ -180,7 +180,6 @@ Friend Class BlSistema
     Public Function EncomendasPrioridadesGetById(ByVal Id As Integer) As CWEncPrioridade
         Dim lstSql As List(Of brameRel.velvovo_ARM_PrioridadeEncomendas)
         Dim retcw As CWEncPrioridade = New CWEncPrioridade
-        Dim efet As CWEncPrioridade = Nothing
 
         mLog.LogInfo("BlSistema::EncomendasPrioridadesGetById Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.LogLigacao)
 
@@ -191,7 +190,6 @@ Friend Class BlSistema
         retcw.resErrNum = 0
         Try
             'read results
-            efet = Nothing
             lstSql = mconnSys.PrioridadesEncomendasGet(Id)
             For Each rec As brameRel.velvovo_ARM_PrioridadeEncomendas In lstSql
                 retcw.Cor = IIf(IsNothing(rec.Cor), -1, rec.Cor)
@@ -372,7 +370,6 @@ Friend Class BlSistema
     Public Function EncomendasEstadosGetById(ByVal Id As Integer) As CWEncEstado
         Dim lstSql As List(Of brameRel.velvovo_ARM_EstadoEncomendas)
         Dim retcw As CWEncEstado = New CWEncEstado
-        Dim efet As CWEncEstado = Nothing
 
         mLog.LogInfo("BlSistema::EncomendasEstadosGetById Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.LogLigacao)
 
@@ -383,7 +380,6 @@ Friend Class BlSistema
         retcw.resErrNum = 0
         Try
             'read results
-            efet = Nothing
             lstSql = mconnSys.EstadosEncomendasGet(Id)
             For Each rec As brameRel.velvovo_ARM_EstadoEncomendas In lstSql
                 retcw.Id = rec.Id
@@ -608,7 +604,6 @@ Friend Class BlSistema
                 .MaxLinInventario = par.MaxLinInventario
                 .EncEmConferencia = par.EncEmConferencia
             End With
-            sqlres = Nothing
             ' If the connector returns Nothing, reading resType on the next line throws and the
             ' Catch reports it as an error.
             sqlres = mconnSys.ParametrosAplicacaoUpd(pp)
@@ -1027,7 +1022,6 @@ Friend Class BlSistema
 
     End Function
     Public Function UserGetById(Id As Integer) As CWUtilizador
-        Dim retsql As Long = 0
         Dim retcw As CWUtilizador = New CWUtilizador
 
         mLog.LogInfo("BlSistema::UserGetById Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.LogLigacao)
