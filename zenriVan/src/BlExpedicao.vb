@@ -547,8 +547,8 @@ Friend Class BlExpedicao
 
             For Each dalenc In dalencs
 
-                Dim idALenc As Integer? = dalenc.ENCAPROVADA
-                Dim boolAprovada As Boolean? = (idALenc = 1)
+                Dim encAprovada As Integer? = dalenc.ENCAPROVADA
+                Dim boolAprovada As Boolean? = (encAprovada = 1)
                 Aprovada = boolAprovada
 
 
