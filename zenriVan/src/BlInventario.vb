@@ -133,7 +133,7 @@ Friend Class BlInventario
 
         Dim lCodBarras As List(Of velvovo_ARM_Inventario_ValidaCodBarras_Result)
         Dim itm As velvovo_ARM_Inventario_ValidaCodBarras_Result
-        Dim resLst As CWContagemValidaCodBar = Nothing
+        Dim resObj As CWContagemValidaCodBar = Nothing
 
         mLog.LogInfo("BlInventario::ContagemValidaCodigoBarras Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.Debug)
         Try
@@ -142,31 +142,31 @@ Friend Class BlInventario
             If lCodBarras.Count > 0 Then
                 ' When several rows match the barcode, only the first is used.
                 itm = lCodBarras.First
-                resLst = New CWContagemValidaCodBar(itm.CodBarras, itm.CodArtigo, itm.ArtNome, itm.CodBarQtd, itm.CodBarUni, itm.CodBarTipo, itm.ArtUnBase, itm.ArtUnEmbalagem, itm.ArtUnTransporte, itm.ArtFactorEmbalagem, itm.ArtFactorTransporte)
+                resObj = New CWContagemValidaCodBar(itm.CodBarras, itm.CodArtigo, itm.ArtNome, itm.CodBarQtd, itm.CodBarUni, itm.CodBarTipo, itm.ArtUnBase, itm.ArtUnEmbalagem, itm.ArtUnTransporte, itm.ArtFactorEmbalagem, itm.ArtFactorTransporte)
             Else
                 ' No match still returns a populated object, carrying the scanned code back and
                 ' both factor arguments at 1. Code that multiplies by those factors then leaves
                 ' quantities unchanged. resType error is what signals "not found".
-                resLst = New CWContagemValidaCodBar(codbarras, "", "", 0, "", 0, "", "", "", 1, 1)
-                resLst.resType = CWExpResult.EnumResultType.error
-                resLst.resMessage = "Não existe Código de Artigo para o Código de Barras indicado."
+                resObj = New CWContagemValidaCodBar(codbarras, "", "", 0, "", 0, "", "", "", 1, 1)
+                resObj.resType = CWExpResult.EnumResultType.error
+                resObj.resMessage = "Não existe Código de Artigo para o Código de Barras indicado."
             End If
 
         Catch ex As Exception
             ' Any partial result is discarded and replaced by the same default object as the
             ' not-found branch, with the exception details added.
-            resLst = New CWContagemValidaCodBar(codbarras, "", "", 0, "", 0, "", "", "", 1, 1)
-            resLst.resType = CWExpResult.EnumResultType.error
-            resLst.resErrNum = ex.HResult
-            resLst.resMessage = "BlInventario::ContagemValidaCodigoBarras Erro: " & ex.Message
+            resObj = New CWContagemValidaCodBar(codbarras, "", "", 0, "", 0, "", "", "", 1, 1)
+            resObj.resType = CWExpResult.EnumResultType.error
+            resObj.resErrNum = ex.HResult
+            resObj.resMessage = "BlInventario::ContagemValidaCodigoBarras Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then
-                resLst.resMessage &= vbNewLine & "Inner : " & ex.InnerException.Message
+                resObj.resMessage &= vbNewLine & "Inner : " & ex.InnerException.Message
             End If
-            mLog.LogInfo(resLst.resMessage, EventLogEntryType.Error, 0, True)
+            mLog.LogInfo(resObj.resMessage, EventLogEntryType.Error, 0, True)
         End Try
 
         mLog.LogInfo("BlInventario::ContagemValidaCodigoBarras Fim", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.Debug)
-        Return resLst
+        Return resObj
 
     End Function
 
