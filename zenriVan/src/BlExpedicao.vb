@@ -669,9 +669,7 @@ Friend Class BlExpedicao
     ''' No Try here, so data layer exceptions reach the caller.
     ''' </summary>
     Public Function RecolhaEncomendaTotalmenteRecolhida(ByVal Encomenda As Integer) As Boolean
-        Dim bRes As Boolean
-        bRes = mconnExp.RecolhaEncomendaTotalmenteRecolhida(Encomenda)
-        Return bRes
+        Return mconnExp.RecolhaEncomendaTotalmenteRecolhida(Encomenda)
     End Function
 
     ''' <summary>
@@ -814,22 +812,14 @@ Friend Class BlExpedicao
     ''' No Try here, so a data layer exception reaches the caller.
     ''' </summary>
     Public Function SeparacaoPercentagemQuantGet(ByVal EncomendaId As Integer) As Double
-        Dim res As Double = 0
-
-        res = mconnExp.SeparacaoPercentagemQuantGet(EncomendaId)
-
-        Return res
+        Return mconnExp.SeparacaoPercentagemQuantGet(EncomendaId)
     End Function
 
     ''' <summary>
     ''' No Try here, so a data layer exception reaches the caller.
     ''' </summary>
     Public Function SeparacaoPercentagemLinhasGet(ByVal EncomendaId As Integer) As Double
-        Dim res As Double = 0
-
-        res = mconnExp.SeparacaoPercentagemLinhasGet(EncomendaId)
-
-        Return res
+        Return mconnExp.SeparacaoPercentagemLinhasGet(EncomendaId)
     End Function
 
     ''' <summary>
@@ -1495,26 +1485,18 @@ Friend Class BlExpedicao
     End Function
 
     ''' <summary>
-    ''' The data layer value is held in a Long and returned as Integer. A value outside the Integer
+    ''' The data layer returns a Long, which is returned as Integer. A value outside the Integer
     ''' range throws OverflowException on the return, and there is no Try to catch it.
     ''' </summary>
     Public Function PackingListLineAdd(Encomenda As Integer, EncLinha As Integer, artigo As String, nome As String, codbarras As String, factor As Double, unidades As Double, caixas As Integer, paletes As String, ordem As Integer) As Integer
-        Dim res As Long = 0
-
-        res = mconnExp.PackingListLineAdd(Encomenda, EncLinha, artigo, nome, codbarras, factor, unidades, caixas, paletes, ordem)
-
-        Return res
+        Return mconnExp.PackingListLineAdd(Encomenda, EncLinha, artigo, nome, codbarras, factor, unidades, caixas, paletes, ordem)
     End Function
 
     ''' <summary>
     ''' Deletes one packing list line and returns the data layer result unchanged.
     ''' </summary>
     Public Function PackingListLineDel(lineId As Integer) As Integer
-        Dim res As Integer = 0
-
-        res = mconnExp.PackingListLineDel(lineId)
-
-        Return res
+        Return mconnExp.PackingListLineDel(lineId)
 
     End Function
 
@@ -1523,11 +1505,7 @@ Friend Class BlExpedicao
     ''' </summary>
     Public Function PackingListLineUpd(lineId As Integer, Encomenda As Integer, EncLinha As Integer, artigo As String, nome As String, codbarras As String, factor As Double, unidades As Double, caixas As Integer, paletes As String, ordem As Integer) As Integer
 
-        Dim res As Integer = 0
-
-        res = mconnExp.PackingListLineUpd(lineId, Encomenda, EncLinha, artigo, nome, codbarras, factor, unidades, caixas, paletes, ordem)
-
-        Return res
+        Return mconnExp.PackingListLineUpd(lineId, Encomenda, EncLinha, artigo, nome, codbarras, factor, unidades, caixas, paletes, ordem)
 
     End Function
 
@@ -1540,14 +1518,11 @@ Friend Class BlExpedicao
     ''' </summary>
     Private Function TranslateDataEmStringToDate(sData As String) As Date
 
-        Dim dRes As Date
         Dim sDataDalDt As String = sData.Substring(0, 10) & " 00:00:00"
 
         ' InvariantCulture makes the parse the same on every machine, and the "-" separators are
         ' matched literally.
-        dRes = Date.ParseExact(sDataDalDt, "dd-MM-yyyy hh:mm:ss", CultureInfo.InvariantCulture)
-
-        Return dRes
+        Return Date.ParseExact(sDataDalDt, "dd-MM-yyyy hh:mm:ss", CultureInfo.InvariantCulture)
 
     End Function
 

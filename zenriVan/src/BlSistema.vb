@@ -71,9 +71,7 @@ Friend Class BlSistema
     ''' There is no Try and no log entry, so a connector exception reaches the COM caller unchanged.
     ''' </summary>
     Public Function PostoIdentificacao() As String
-        Dim retval As String = String.Empty
-        retval = mconnSys.PostoIdentificacaoGet()
-        Return retval
+        Return mconnSys.PostoIdentificacaoGet()
     End Function
 
     ''' <summary>
@@ -935,8 +933,7 @@ Friend Class BlSistema
     End Function
     Public Function NxtDocHeaderObservacoesGet(Encomenda As Integer) As String
         ' There is no Try and no log entry, so a connector exception reaches the caller unchanged.
-        Dim retval As String = mconnSys.NextDocHeaderObservacoesGet(Encomenda)
-        Return retval
+        Return mconnSys.NextDocHeaderObservacoesGet(Encomenda)
     End Function
 
     Public Function UserValidateLogin(usercod As String, password As String) As CWUtilizador

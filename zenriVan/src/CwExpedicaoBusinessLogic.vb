@@ -58,14 +58,11 @@ Friend Class CwExpedicaoBusinessLogic
     End Function
 
     Public Function EncomendasProntas(ByVal dtDesde As DateTime) As EncomendasProntasList
-        Dim Results As EncomendasProntasList = New EncomendasProntasList
-        Return Results
+        Return New EncomendasProntasList
     End Function
 
     Public Function EncomendaColocaEmRecolha(ByVal Encomenda As Long, ByVal UserId As Long, ByVal Terminal As String) As Long
-        Dim lRes As Long = 0
-        lRes = oGa.EncomendaColocaEmRecolha(Encomenda, UserId, Terminal)
-        Return lRes
+        Return oGa.EncomendaColocaEmRecolha(Encomenda, UserId, Terminal)
 
     End Function
 
@@ -91,9 +88,7 @@ Friend Class CwExpedicaoBusinessLogic
     ''' The line is identified by article code here, not by line ID.
     ''' </summary>
     Public Function ArtigoEmRecolhaUpdateQntRecolhida(ByVal artigo As String, ByVal qntrec As Double) As Long
-        Dim lRes As Long = 0
-        lRes = oGa.ArtigoEmRecolhaUpdateQntRecolhida(artigo, qntrec)
-        Return lRes
+        Return oGa.ArtigoEmRecolhaUpdateQntRecolhida(artigo, qntrec)
 
     End Function
 
@@ -156,10 +151,7 @@ Friend Class CwExpedicaoBusinessLogic
     Public Function PackingListLineAdd(ByVal Encomenda As Long, ByVal EncLinha As Long, ByVal artigo As String, ByVal nome As String,
         ByVal codbarras As String, ByVal factor As Double, ByVal unidades As Double, ByVal caixas As Integer,
         ByVal paletes As String, ByVal ordem As Long) As Long
-        Dim lRes As Long = 0
-
-        lRes = oGa.PackingListLineAdd(Encomenda, EncLinha, artigo, nome, codbarras, factor, unidades, caixas, paletes, ordem)
-        Return lRes
+        Return oGa.PackingListLineAdd(Encomenda, EncLinha, artigo, nome, codbarras, factor, unidades, caixas, paletes, ordem)
 
     End Function
 
@@ -170,10 +162,7 @@ Friend Class CwExpedicaoBusinessLogic
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function PackingListLineDel(ByVal lineId As Integer) As Long
-        Dim lRes As Long = 0
-
-        lRes = oGa.PackingListLineDel(lineId)
-        Return lRes
+        Return oGa.PackingListLineDel(lineId)
 
     End Function
 
@@ -181,10 +170,7 @@ Friend Class CwExpedicaoBusinessLogic
     Public Function PackingListLineUpd(ByVal lineId As Integer, ByVal Encomenda As Long, ByVal EncLinha As Long, ByVal artigo As String, ByVal nome As String,
         ByVal codbarras As String, ByVal factor As Double, ByVal unidades As Double, ByVal caixas As Integer,
         ByVal paletes As String, ByVal ordem As Long) As Long
-        Dim lRes As Long = 0
-
-        lRes = oGa.PackingListLineUpd(lineId, Encomenda, EncLinha, artigo, nome, codbarras, factor, unidades, caixas, paletes, ordem)
-        Return lRes
+        Return oGa.PackingListLineUpd(lineId, Encomenda, EncLinha, artigo, nome, codbarras, factor, unidades, caixas, paletes, ordem)
 
     End Function
 
