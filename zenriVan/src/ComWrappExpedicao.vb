@@ -35,38 +35,31 @@ Public Class ComWrappExpedicao
     ''' which format it accepts.
     ''' </summary>
     Public Function EncomendasNaoSatisfeitasGet(UtilizadorId As Integer, desde As String) As CWLstEncomendas
-        Dim res As CWLstEncomendas = mBlExpedicao.EncomendasNaoSatisfeitasGet(UtilizadorId, desde)
-        Return res
+        Return mBlExpedicao.EncomendasNaoSatisfeitasGet(UtilizadorId, desde)
     End Function
 
     Public Function EncomendasParaPackingListGet(UtilizadorId As Integer, Desde As String) As CWLstEncomendas
-        Dim res As CWLstEncomendas = mBlExpedicao.EncomendasParaPackingListGet(UtilizadorId, Desde)
-        Return res
+        Return mBlExpedicao.EncomendasParaPackingListGet(UtilizadorId, Desde)
     End Function
 
     Public Function EncomendasBoasParaExpedicaoGet(UtilizadorId As Integer) As CWLstEncomendas
-        Dim res As CWLstEncomendas = mBlExpedicao.EncomendasBoasParaExpedicaoGet(UtilizadorId)
-        Return res
+        Return mBlExpedicao.EncomendasBoasParaExpedicaoGet(UtilizadorId)
     End Function
 
     Public Function EncomendasEmRecolhaGet(UtilizadorId As Integer, Terminal As String) As CWLstEncomendas
-        Dim res As CWLstEncomendas = mBlExpedicao.EncomendasEmRecolhaGet(UtilizadorId, Terminal)
-        Return res
+        Return mBlExpedicao.EncomendasEmRecolhaGet(UtilizadorId, Terminal)
     End Function
 
     Public Function EncomendasEmExpedicaoGet(UtilizadorId As Integer, Terminal As String) As CWLstEncomendas
-        Dim res As CWLstEncomendas = mBlExpedicao.EncomendasEmExpedicaoGet(UtilizadorId, Terminal)
-        Return res
+        Return mBlExpedicao.EncomendasEmExpedicaoGet(UtilizadorId, Terminal)
     End Function
 
     Public Function EncomendasArtigosEmExpedicaoGet(UtilizadorId As Integer, Terminal As String) As CWLstArtEmExpedicao
-        Dim res As CWLstArtEmExpedicao = mBlExpedicao.EncomendasArtigosEmExpedicaoGet(UtilizadorId, Terminal)
-        Return res
+        Return mBlExpedicao.EncomendasArtigosEmExpedicaoGet(UtilizadorId, Terminal)
     End Function
 
     Public Function EncomendaPropriedadesGet(UtilizadorId As Integer, EncomendaId As Integer) As CWEncomendaHeader
-        Dim res As CWEncomendaHeader = mBlExpedicao.EncomendaPropriedadesGet(UtilizadorId, EncomendaId)
-        Return res
+        Return mBlExpedicao.EncomendaPropriedadesGet(UtilizadorId, EncomendaId)
     End Function
 
     ''' <summary>
@@ -74,18 +67,15 @@ Public Class ComWrappExpedicao
     ''' belongs to BlExpedicao.
     ''' </summary>
     Public Function EncomendaPropriedadesSet(UtilizadorId As Integer, EncomendaId As Integer, Prioridade As Integer, Estado As Integer, DataPrevista As String, Observacoes As String) As CWExpResult
-        Dim res As CWExpResult = mBlExpedicao.EncomendaPropriedadesSet(UtilizadorId, EncomendaId, Prioridade, Estado, DataPrevista, Observacoes)
-        Return res
+        Return mBlExpedicao.EncomendaPropriedadesSet(UtilizadorId, EncomendaId, Prioridade, Estado, DataPrevista, Observacoes)
     End Function
 
     Public Function EncomendaPercSatisfacaoGet(UtilizadorId As Integer, EncomendaId As Integer) As Double
-        Dim res As Double = mBlExpedicao.EncomendaPercSatisfacaoGet(UtilizadorId, EncomendaId)
-        Return res
+        Return mBlExpedicao.EncomendaPercSatisfacaoGet(UtilizadorId, EncomendaId)
     End Function
 
     Public Function EncomendaEmExpedicaoSet(UtilizadorId As Integer, EncomendaId As Integer, Terminal As String) As CWExpResult
-        Dim res As CWExpResult = mBlExpedicao.EncomendaEmExpedicaoSet(UtilizadorId, EncomendaId, Terminal)
-        Return res
+        Return mBlExpedicao.EncomendaEmExpedicaoSet(UtilizadorId, EncomendaId, Terminal)
     End Function
 
     ''' <summary>
@@ -93,23 +83,19 @@ Public Class ComWrappExpedicao
     ''' enum.
     ''' </summary>
     Public Function EncomendaEmRecolhaSet(UtilizadorId As Integer, EncomendaId As Integer, Terminal As String, Observacoes As String, ModRecolha As CWEnumModoRecolha) As CWExpResult
-        Dim res As CWExpResult = mBlExpedicao.EncomendaEmRecolhaSet(UtilizadorId, EncomendaId, Terminal, Observacoes, ModRecolha)
-        Return res
+        Return mBlExpedicao.EncomendaEmRecolhaSet(UtilizadorId, EncomendaId, Terminal, Observacoes, ModRecolha)
     End Function
 
     Public Function EncomendaAprovadaGet(UtilizadorId As Integer, EncomendaId As Integer) As Boolean
-        Dim res As Boolean = mBlExpedicao.EncomendaAprovadaGet(UtilizadorId, EncomendaId)
-        Return res
+        Return mBlExpedicao.EncomendaAprovadaGet(UtilizadorId, EncomendaId)
     End Function
 
     Public Function RecolhaQuantidadeSet(UtilizadorId As Integer, Terminal As String, EncomendaId As Integer, CodArtigo As String, Quantidade As Double) As CWExpArtInfo
-        Dim res As CWExpArtInfo = mBlExpedicao.RecolhaQuantidadeSet(UtilizadorId, Terminal, EncomendaId, CodArtigo, Quantidade)
-        Return res
+        Return mBlExpedicao.RecolhaQuantidadeSet(UtilizadorId, Terminal, EncomendaId, CodArtigo, Quantidade)
     End Function
 
     Public Function RecolhaArtigosGet(UtilizadorId As Integer, Terminal As String, EncomendaId As Integer, Ordem As CWEnumOrdemRecArtigo, Estado As CWEnumEstadoRecArtigo) As CWLstExpArtInfo
-        Dim res As CWLstExpArtInfo = mBlExpedicao.RecolhaArtigosGet(UtilizadorId, Terminal, EncomendaId, Ordem, Estado)
-        Return res
+        Return mBlExpedicao.RecolhaArtigosGet(UtilizadorId, Terminal, EncomendaId, Ordem, Estado)
     End Function
 
     ''' <summary>
@@ -117,42 +103,34 @@ Public Class ComWrappExpedicao
     ''' interface. Unlike RecolhaArtigosGet it takes no Terminal, and it calls RecolhaArtigosExGet.
     ''' </summary>
     Function RecolhaArtigosGetEx(UtilizadorId As Integer, EncomendaId As Integer, Ordem As CWEnumOrdemRecArtigo, Estado As CWEnumEstadoRecArtigo) As CWLstExpArtInfo
-        Dim res As CWLstExpArtInfo = mBlExpedicao.RecolhaArtigosExGet(UtilizadorId, EncomendaId, Ordem, Estado)
-        Return res
+        Return mBlExpedicao.RecolhaArtigosExGet(UtilizadorId, EncomendaId, Ordem, Estado)
     End Function
 
     ''' <summary>
     ''' This call, like the SeparacaoPercentagem calls below, takes no UtilizadorId.
     ''' </summary>
     Public Function RecolhaEncomendaTotalmenteRecolhida(EncomendaId As Integer) As Boolean
-        Dim res As Boolean = mBlExpedicao.RecolhaEncomendaTotalmenteRecolhida(EncomendaId)
-        Return res
+        Return mBlExpedicao.RecolhaEncomendaTotalmenteRecolhida(EncomendaId)
     End Function
 
     Public Function SeparacaoArtigosGet(UtilizadorId As Integer, Terminal As String, EncomendaId As Integer, Ordem As CWEnumOrdemRecArtigo, Estado As CWEnumEstadoRecArtigo) As CWLstExpArtInfo
-        Dim res As CWLstExpArtInfo = mBlExpedicao.SeparacaoArtigosGet(UtilizadorId, Terminal, EncomendaId, Ordem, Estado)
-        Return res
+        Return mBlExpedicao.SeparacaoArtigosGet(UtilizadorId, Terminal, EncomendaId, Ordem, Estado)
     End Function
 
     Public Function SeparacaoQuantidadeSet(UtilizadorId As Integer, Terminal As String, EncomendaId As Integer, CodArtigo As String, Quantidade As Double) As CWExpArtInfo
-        Dim res As CWExpArtInfo = mBlExpedicao.SeparacaoQuantidadeSet(UtilizadorId, Terminal, EncomendaId, CodArtigo, Quantidade)
-        Return res
+        Return mBlExpedicao.SeparacaoQuantidadeSet(UtilizadorId, Terminal, EncomendaId, CodArtigo, Quantidade)
     End Function
 
     Public Function SeparacaoTotalSet(UtilizadorId As Integer, Terminal As String, EncomendaId As Integer) As CWExpResult
-        Dim res As CWExpResult = mBlExpedicao.SeparacaoTotalSet(UtilizadorId, Terminal, EncomendaId)
-        Return res
+        Return mBlExpedicao.SeparacaoTotalSet(UtilizadorId, Terminal, EncomendaId)
     End Function
 
     Public Function SeparacaoPercentagemQuantGet(EncomendaId As Integer) As Double
-        Dim res As Double = mBlExpedicao.SeparacaoPercentagemQuantGet(EncomendaId)
-        Return res
+        Return mBlExpedicao.SeparacaoPercentagemQuantGet(EncomendaId)
     End Function
 
     Public Function SeparacaoPercentagemLinhasGet(EncomendaId As Integer) As Double
-        Dim res As Double = 0
-        res = mBlExpedicao.SeparacaoPercentagemLinhasGet(EncomendaId)
-        Return res
+        Return mBlExpedicao.SeparacaoPercentagemLinhasGet(EncomendaId)
     End Function
 
     ''' <summary>
@@ -185,9 +163,7 @@ Public Class ComWrappExpedicao
     End Function
 
     Public Function SeparacaoLinhaExtraSave(linext As CWExpArtInfo) As CWExpResult
-        Dim res As New CWExpResult(CWExpResult.EnumResultType.success, "", 0)
-        res = mBlExpedicao.SeparacaoLinhaExtraSave(linext)
-        Return res
+        Return mBlExpedicao.SeparacaoLinhaExtraSave(linext)
     End Function
 
     Public Function SeparacaoLinhaExtraGet(linId As Integer) As CWExpArtInfo
@@ -195,38 +171,31 @@ Public Class ComWrappExpedicao
     End Function
 
     Public Function SeparacaoLinhaExtraDelete(linId As Integer) As CWExpResult
-        Dim res As CWExpResult = mBlExpedicao.SeparacaoLinhaExtraDelete(linId)
-        Return res
+        Return mBlExpedicao.SeparacaoLinhaExtraDelete(linId)
     End Function
 
     Public Function EncomendaCancelar(UtilizadorId As Integer, EncomendaId As Integer) As CWExpResult
-        Dim res As CWExpResult = mBlExpedicao.EncomendaCancelar(UtilizadorId, EncomendaId)
-        Return res
+        Return mBlExpedicao.EncomendaCancelar(UtilizadorId, EncomendaId)
     End Function
 
     Public Function EncomendasProntasGet(UtilizadorId As Integer, Terminal As String) As CWLstEncomendas
-        Dim res As CWLstEncomendas = mBlExpedicao.EncomendasProntasGet(UtilizadorId, Terminal)
-        Return res
+        Return mBlExpedicao.EncomendasProntasGet(UtilizadorId, Terminal)
     End Function
 
     Public Function EncomendaFinalizar(UtilizadorId As Integer, EncomendaId As Integer, TipoDoc As String, Serie As String, Sector As String, Converte As Boolean) As CWExpResult
-        Dim res As CWExpResult = mBlExpedicao.EncomendaFinalizar(UtilizadorId, EncomendaId, TipoDoc, Serie, Sector, Converte)
-        Return res
+        Return mBlExpedicao.EncomendaFinalizar(UtilizadorId, EncomendaId, TipoDoc, Serie, Sector, Converte)
     End Function
 
     Public Function EncomendaProntaSet(UtilizadorId As Integer, Terminal As String, EncomendaId As Integer) As CWExpResult
-        Dim res As CWExpResult = mBlExpedicao.EncomendaProntaSet(UtilizadorId, Terminal, EncomendaId)
-        Return res
+        Return mBlExpedicao.EncomendaProntaSet(UtilizadorId, Terminal, EncomendaId)
     End Function
 
     Public Function EncomendasHistoricoGet(UtilizadorId As Integer, desde As String) As CWLstEncomendas
-        Dim res As CWLstEncomendas = mBlExpedicao.EncomendasHistoricoGet(UtilizadorId, desde)
-        Return res
+        Return mBlExpedicao.EncomendasHistoricoGet(UtilizadorId, desde)
     End Function
 
     Public Function EncomendasHistoricoConfGet(Desde As String) As CWLstHistHdrConferencias
-        Dim res As CWLstHistHdrConferencias = mBlExpedicao.EncomendasHistoricoConfGet(Desde)
-        Return res
+        Return mBlExpedicao.EncomendasHistoricoConfGet(Desde)
     End Function
 
     ''' <summary>
@@ -234,8 +203,7 @@ Public Class ComWrappExpedicao
     ''' passed through in that order.
     ''' </summary>
     Public Function EncomendasHistoricoRupturasGet(dtini As String, dtfin As String, vndini As String, vndfin As String, cliini As String, clifin As String, artini As String, artfin As String) As CWLstHistRupturas
-        Dim res As CWLstHistRupturas = mBlExpedicao.EncomendasHistoricoRupturasGet(dtini, dtfin, vndini, vndfin, cliini, clifin, artini, artfin)
-        Return res
+        Return mBlExpedicao.EncomendasHistoricoRupturasGet(dtini, dtfin, vndini, vndfin, cliini, clifin, artini, artfin)
     End Function
 
     Public Function EncomendaEmConferenciaTerminadaGet(EncomendaId As Integer) As Boolean
@@ -263,9 +231,7 @@ Public Class ComWrappExpedicao
     ''' unchanged.
     ''' </summary>
     Function PackingListLineAdd(Encomenda As Integer, EncLinha As Integer, artigo As String, nome As String, codbarras As String, factor As Double, unidades As Double, caixas As Integer, paletes As String, ordem As Integer) As Integer
-        Dim res As Integer = 0
-        res = mBlExpedicao.PackingListLineAdd(Encomenda, EncLinha, artigo, nome, codbarras, factor, unidades, caixas, paletes, ordem)
-        Return res
+        Return mBlExpedicao.PackingListLineAdd(Encomenda, EncLinha, artigo, nome, codbarras, factor, unidades, caixas, paletes, ordem)
     End Function
 
     ''' <summary>
@@ -273,9 +239,7 @@ Public Class ComWrappExpedicao
     ''' unchanged.
     ''' </summary>
     Function PackingListLineDel(lineId As Integer) As Integer
-        Dim res As Integer = 0
-        res = mBlExpedicao.PackingListLineDel(lineId)
-        Return res
+        Return mBlExpedicao.PackingListLineDel(lineId)
     End Function
 
     ''' <summary>
@@ -283,9 +247,7 @@ Public Class ComWrappExpedicao
     ''' PackingListLineAdd.
     ''' </summary>
     Function PackingListLineUpd(lineId As Integer, Encomenda As Integer, EncLinha As Integer, artigo As String, nome As String, codbarras As String, factor As Double, unidades As Double, caixas As Integer, paletes As String, ordem As Integer) As Integer
-        Dim res As Integer = 0
-        res = mBlExpedicao.PackingListLineUpd(lineId, Encomenda, EncLinha, artigo, nome, codbarras, factor, unidades, caixas, paletes, ordem)
-        Return res
+        Return mBlExpedicao.PackingListLineUpd(lineId, Encomenda, EncLinha, artigo, nome, codbarras, factor, unidades, caixas, paletes, ordem)
     End Function
 
 End Class

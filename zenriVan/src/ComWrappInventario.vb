@@ -75,8 +75,7 @@ Public Class ComWrappInventario
     ''' Total is ByRef and is filled in by this wrapper, not by BlInventario.
     ''' </summary>
     Public Function PreparacaoLinhasGet(ByVal idPreparacao As Integer, ByRef Total As Integer) As CWLstPreparacaoLinha
-        Dim res As CWLstPreparacaoLinha = Nothing
-        res = mBlInventario.PreparacaoLinhasGet(idPreparacao)
+        Dim res As CWLstPreparacaoLinha = mBlInventario.PreparacaoLinhasGet(idPreparacao)
         ' Total is read from res.Lst, so this line needs BlInventario to return a result with Lst
         ' set. With no lines, Total is 0.
         Total = res.Lst.Count

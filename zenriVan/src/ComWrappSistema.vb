@@ -37,111 +37,92 @@ Public Class ComWrappSistema
 
 #Region "Terminais"
     Public Function PostoIdentificacao() As String
-        Dim result As String = String.Empty
-        result = mBlSistema.PostoIdentificacao()
-        Return result
+        Return mBlSistema.PostoIdentificacao()
     End Function
 
     Public Function PostosGet() As CWLstTerminais
-        Dim result As CWLstTerminais = mBlSistema.PostosGet()
-        Return result
+        Return mBlSistema.PostosGet()
     End Function
 #End Region
 
 #Region "Parametros aplicação"
     Public Function AppParametrosGet() As CWArmazensParametros
-        Dim result As CWArmazensParametros = mBlSistema.AppParametrosGet()
-        Return result
+        Return mBlSistema.AppParametrosGet()
     End Function
 
     ''' <summary>
     ''' par goes to BlSistema as received. Nothing is not rejected here.
     ''' </summary>
     Public Function AppParametrosUpdate(par As CWArmazensParametros) As CWExpResult
-        Dim result As CWExpResult = mBlSistema.AppParametrosUpdate(par)
-        Return result
+        Return mBlSistema.AppParametrosUpdate(par)
     End Function
 #End Region
 
 #Region "prioridade de encomenda"
 
     Public Function EncomendasPrioridadesGetAll() As CWLstEncPrioridades
-        Dim result As CWLstEncPrioridades = mBlSistema.EncomendasPrioridadesGetAll
-        Return result
+        Return mBlSistema.EncomendasPrioridadesGetAll
     End Function
 
     Public Function EncomendasPrioridadesGetById(Id As Integer) As CWEncPrioridade
-        Dim result As CWEncPrioridade = mBlSistema.EncomendasPrioridadesGetById(Id)
-        Return result
+        Return mBlSistema.EncomendasPrioridadesGetById(Id)
     End Function
 
     Public Function EncomendasPrioridadeAdd(sPrioridade As String, iCor As Integer) As CWExpResult
-        Dim result As CWExpResult = mBlSistema.EncomendasPrioridadeAdd(sPrioridade, iCor)
-        Return result
+        Return mBlSistema.EncomendasPrioridadeAdd(sPrioridade, iCor)
     End Function
 
     Public Function EncomendasPrioridadeUpdate(Id As Integer, sPrioridade As String, iCor As Integer) As CWExpResult
-        Dim result As CWExpResult = mBlSistema.EncomendasPrioridadeUpdate(Id, sPrioridade, iCor)
-        Return result
+        Return mBlSistema.EncomendasPrioridadeUpdate(Id, sPrioridade, iCor)
     End Function
 
     Public Function EncomendasPrioridadeDelete(Id As Integer) As CWExpResult
-        Dim result As CWExpResult = mBlSistema.EncomendasPrioridadeDelete(Id)
-        Return result
+        Return mBlSistema.EncomendasPrioridadeDelete(Id)
     End Function
 #End Region
 
 #Region "estado de encomenda"
 
     Public Function EncomendasEstadosGetAll() As CWLstEncEstados
-        Dim result As CWLstEncEstados = mBlSistema.EncomendasEstadosGetAll
-        Return result
+        Return mBlSistema.EncomendasEstadosGetAll
     End Function
 
     Public Function EncomendasEstadosGetById(Id As Integer) As CWEncEstado
-        Dim result As CWEncEstado = mBlSistema.EncomendasEstadosGetById(Id)
-        Return result
+        Return mBlSistema.EncomendasEstadosGetById(Id)
     End Function
 
     Public Function EncomendasEstadoAdd(sEstado As String, iSeq As Integer, iAut As Integer) As CWExpResult
-        Dim result As CWExpResult = mBlSistema.EncomendasEstadoAdd(sEstado, iSeq, iAut)
-        Return result
+        Return mBlSistema.EncomendasEstadoAdd(sEstado, iSeq, iAut)
     End Function
 
     Public Function EncomendasEstadoUpdate(Id As Integer, sEstado As String, iSeq As Integer, iAut As Integer) As CWExpResult
-        Dim result As CWExpResult = mBlSistema.EncomendasEstadoUpdate(Id, sEstado, iSeq, iAut)
-        Return result
+        Return mBlSistema.EncomendasEstadoUpdate(Id, sEstado, iSeq, iAut)
     End Function
 
     Public Function EncomendasEstadoDelete(Id As Integer) As CWExpResult
-        Dim result As CWExpResult = mBlSistema.EncomendasEstadoDelete(Id)
-        Return result
+        Return mBlSistema.EncomendasEstadoDelete(Id)
     End Function
 
 #End Region
 
 #Region "NXT - tabelas genericas"
     Public Function NxtTipoDocumVendaGet() As CWLstNxtTipoDocumento
-        Dim result As CWLstNxtTipoDocumento = mBlSistema.NxtTipoDocumVendaGet()
-        Return result
+        Return mBlSistema.NxtTipoDocumVendaGet()
     End Function
 
     Public Function NxtTipoDocumAjustamentosGet() As CWLstNxtTipoDocumento
-        Dim result As CWLstNxtTipoDocumento = mBlSistema.NxtTipoDocumAjustamentosGet()
-        Return result
+        Return mBlSistema.NxtTipoDocumAjustamentosGet()
     End Function
 
     ''' <summary>
     ''' TipoDocumento is forwarded as given. An empty string or Nothing is not checked here.
     ''' </summary>
     Public Function NxtSeriesGet(TipoDocumento As String) As CWLstNxtSerie
-        Dim result As CWLstNxtSerie = mBlSistema.NxtSeriesGet(TipoDocumento)
-        Return result
+        Return mBlSistema.NxtSeriesGet(TipoDocumento)
     End Function
 
     Public Function NxtSectoresGet() As CWLstNxtSector
-        Dim result As CWLstNxtSector = mBlSistema.NxtSectoresGet()
-        Return result
+        Return mBlSistema.NxtSectoresGet()
     End Function
 
     Public Function NxtUnidadesGet() As CWLstNxtUnidade
@@ -149,19 +130,16 @@ Public Class ComWrappSistema
     End Function
 
     Public Function NxtArtigoGet(Codigo As String) As CWNxtArtigo
-        Dim result As CWNxtArtigo = mBlSistema.NxtArtigoGet(Codigo)
-        Return result
+        Return mBlSistema.NxtArtigoGet(Codigo)
     End Function
 
     Public Function NxtArmazensGet() As CWLstNxtArmazem
-        Dim result As CWLstNxtArmazem = mBlSistema.NxtArmazensGet()
-        Return result
+        Return mBlSistema.NxtArmazensGet()
     End Function
 
 
     Public Function NxtDocHeaderObservacoesGet(Encomenda As Integer) As String
-        Dim result As String = mBlSistema.NxtDocHeaderObservacoesGet(Encomenda)
-        Return result
+        Return mBlSistema.NxtDocHeaderObservacoesGet(Encomenda)
     End Function
 
 
@@ -174,33 +152,27 @@ Public Class ComWrappSistema
     ''' them is passed back.
     ''' </summary>
     Public Function UserValidateLogin(usercod As String, password As String) As CWUtilizador
-        Dim result As CWUtilizador = mBlSistema.UserValidateLogin(usercod, password)
-        Return result
+        Return mBlSistema.UserValidateLogin(usercod, password)
     End Function
 
     Public Function UserGetAll(quais As EnumQuaisUsers) As CWLstUtilizadores
-        Dim result As CWLstUtilizadores = mBlSistema.UserGetAll(quais)
-        Return result
+        Return mBlSistema.UserGetAll(quais)
     End Function
 
     Public Function UserGetById(Id As Integer) As CWUtilizador
-        Dim result As CWUtilizador = mBlSistema.UserGetById(Id)
-        Return result
+        Return mBlSistema.UserGetById(Id)
     End Function
 
     Public Function UserAdd(codutil As String, nome As String, password As String, nivel As Integer) As CWExpResult
-        Dim result As CWExpResult = mBlSistema.UserAdd(codutil, nome, password, nivel)
-        Return result
+        Return mBlSistema.UserAdd(codutil, nome, password, nivel)
     End Function
 
     Public Function UserUpdate(id As Integer, codutil As String, nome As String, password As String, nivel As Integer, activo As Integer) As CWExpResult
-        Dim result As CWExpResult = mBlSistema.UserUpdate(id, codutil, nome, password, nivel, activo)
-        Return result
+        Return mBlSistema.UserUpdate(id, codutil, nome, password, nivel, activo)
     End Function
 
     Public Function UserDelete(Id As Integer) As CWExpResult
-        Dim result As CWExpResult = mBlSistema.UserDelete(Id)
-        Return result
+        Return mBlSistema.UserDelete(Id)
     End Function
 
 #End Region
