@@ -99,7 +99,6 @@ Friend Class BlSistema
 
         Try
             'read results
-            efet = Nothing
             lstSql = mconnSys.PostosGet
             For Each rec As brameRel.velvovo_ARM_Terminais In lstSql
                 efet = New CWTerminal
@@ -143,7 +142,6 @@ Friend Class BlSistema
 
         Try
             'read results
-            efet = Nothing
             ' The full list is requested with 0. EncomendasPrioridadesGetById(0) sends the same
             ' argument to the connector.
             lstSql = mconnSys.PrioridadesEncomendasGet(0)
@@ -335,7 +333,6 @@ Friend Class BlSistema
 
         Try
             'read results
-            efet = Nothing
             ' The full list is requested with 0, which matches the convention used for priorities.
             lstSql = mconnSys.EstadosEncomendasGet(0)
             For Each rec As brameRel.velvovo_ARM_EstadoEncomendas In lstSql
@@ -644,7 +641,6 @@ Friend Class BlSistema
 
         Try
             'read results
-            efet = Nothing
             lstSql = mconnSys.NextTiposDocumentoGet()
             'select entidade=2 and tpoper=2 e (areag=3 ou areag=4) e tpfstc<>1 
             For Each rec As brameRel.velvovo_ARM_TiposDocumento_Get_Result In lstSql
@@ -695,7 +691,6 @@ Friend Class BlSistema
 
         Try
             'read results
-            efet = Nothing
             lstSql = mconnSys.NextTiposDocumentoGet()
             'select entidade=3 and tpoper=3 e areag=4 
             For Each rec As brameRel.velvovo_ARM_TiposDocumento_Get_Result In lstSql
@@ -741,7 +736,6 @@ Friend Class BlSistema
 
         Try
             'read results
-            efet = Nothing
             ' TipoDocumento is passed unchanged, and every returned series is listed without
             ' filtering.
             lstSql = mconnSys.NextSeriesGet(TipoDocumento)
@@ -785,7 +779,6 @@ Friend Class BlSistema
 
         Try
             'read results
-            efet = Nothing
             ' Every sector returned by the connector is listed, with no filter.
             lstSql = mconnSys.NextSectoresGet()
             For Each rec As brameRel.velvovo_ARM_Sectores_Get_Result In lstSql
@@ -985,7 +978,6 @@ Friend Class BlSistema
 
         Try
             'read results
-            efet = Nothing
 
             ' Markers 1 to 3 bracket the connector call and the mapping loop. A trace shows which
             ' step was reached before a failure.
