@@ -252,7 +252,7 @@ Partial Public Class Expedicao
     ''' Devolve encomendas "boas" para enviar para recolha/separação, ou seja, encomendas confirmadas sem ruptura em DC nem em Doc.Legal em modo real
     ''' </summary>
     ''' <param name="desde">Data desde onde se consideram encomendas e rupturas</param>
-    Public Function EncomendasBoasParaRecolhaoGet(ByVal desde As Date) As List(Of velvovo_ARM_PrepEncomendasBoasParaRecolha_Get_Result)
+    Public Function EncomendasBoasParaRecolhaGet(ByVal desde As Date) As List(Of velvovo_ARM_PrepEncomendasBoasParaRecolha_Get_Result)
         Dim result As System.Data.Entity.Core.Objects.ObjectResult(Of velvovo_ARM_PrepEncomendasBoasParaRecolha_Get_Result) = Nothing
         Dim errText As String = String.Empty
 

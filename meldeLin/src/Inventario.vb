@@ -359,7 +359,7 @@ Public Class Inventario
     ''' <param name="artigo">Artigo para o qual é actualizado o preço de custo.</param>
     ''' <param name="prCusto">Preço de Custo.</param>
     ''' <returns></returns>
-    Public Function PreparacaoLinesUpadtePrCustoByArtigo(idPreparacao As Integer, artigo As String, prCusto As Double) As ArmResult
+    Public Function PreparacaoLinesUpdatePrCustoByArtigo(idPreparacao As Integer, artigo As String, prCusto As Double) As ArmResult
 
         Dim registo As brameRel.velvovo_ARM_Inventario_Lns = Nothing
         Dim resfinal As New ArmResult(ArmResult.EnumResultType.success, "")
@@ -399,7 +399,7 @@ Public Class Inventario
                 resfinal.resMessage &= vbNewLine & "Inner : " & ex.InnerException.Message
             End If
         End Try
-        PreparacaoLinesUpadtePrCustoByArtigo = resfinal
+        PreparacaoLinesUpdatePrCustoByArtigo = resfinal
     End Function
 
     ''' <summary>
@@ -569,7 +569,7 @@ Public Class Inventario
                             ' TryParse uses the current culture, so the decimal separator in the
                             ' file must match the system settings.
                             If Double.TryParse(linha(1).ToString().Trim, vPrCusto) Then
-                                rFinal = Me.PreparacaoLinesUpadtePrCustoByArtigo(idPreparacao, vArtigo, vPrCusto)
+                                rFinal = Me.PreparacaoLinesUpdatePrCustoByArtigo(idPreparacao, vArtigo, vPrCusto)
                                 If rFinal.resType = ArmResult.EnumResultType.error Then
                                     Exit For
                                 End If

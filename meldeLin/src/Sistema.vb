@@ -84,7 +84,7 @@ Public Class Sistema
     ''' tested 2015.05.19
     ''' </remarks>
     Function BDDataBase() As String
-        Return gl_Settings.BbDataBase
+        Return gl_Settings.BdDataBase
     End Function
 
     ''' <summary>

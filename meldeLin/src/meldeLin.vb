@@ -174,7 +174,7 @@ Public Class Settings
             Return Me.mVelvovoServerSql
         End Get
     End Property
-    ReadOnly Property BbDataBase As String
+    ReadOnly Property BdDataBase As String
         Get
             Return Me.mVelvovoBaseDadosSql
         End Get

@@ -455,7 +455,7 @@ Friend Class BlInventario
         Try
             ' Every line of the preparation for this artigo is changed with the one cost price
             ' given.
-            itmRes = mconnInv.PreparacaoLinesUpadtePrCustoByArtigo(idPreparacao, artigo, prCusto)
+            itmRes = mconnInv.PreparacaoLinesUpdatePrCustoByArtigo(idPreparacao, artigo, prCusto)
             resObj.resType = itmRes.resType
             resObj.resMessage = itmRes.resMessage
             resObj.resErrNum = 0
