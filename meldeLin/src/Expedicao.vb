@@ -309,7 +309,7 @@ Partial Public Class Expedicao
             ' ReservaStkQuando = 1 reserves stock when the order enters expedition.
             ' EncomendaParaRecolhaSet handles value 2. Any other value reserves nothing at either
             ' step.
-            If it.ReservaStkQuando = 1 Then
+            If it.ReservaStkQuando = EnumMomentoDeReservaStock.EmExpedicao Then
                 ' reserva de stock
                 rResult = StockDaEncomendaFazerReserva(Encomenda, it)
             End If
@@ -355,7 +355,7 @@ Partial Public Class Expedicao
             ' The reservation result replaces rResult, so the caller sees the reservation outcome
             ' rather than the plain success of the move to picking. An order holds one reservation:
             ' a second send to picking only changes the mode.
-            If it.ReservaStkQuando = 2 AndAlso (From t In mDbContexto.velvovo_ARM_EncEmExpTransf Where t.Encomenda = Encomenda).Count = 0 Then
+            If it.ReservaStkQuando = EnumMomentoDeReservaStock.EmRecolha AndAlso (From t In mDbContexto.velvovo_ARM_EncEmExpTransf Where t.Encomenda = Encomenda).Count = 0 Then
                 ' reserva de stock
                 rResult = StockDaEncomendaFazerReserva(Encomenda, it)
             End If

@@ -445,7 +445,7 @@ Public Class Inventario
                 Dim dataDocAnterior As Date = Datadoc.AddDays(-1)
 
                 Select Case Header.Tipo
-                    Case 1 'Com Quebras
+                    Case EnumPreparacaoInventarioTipo.AcertoInventario 'Com Quebras
                         If rlocal.resType = ArmResult.EnumResultType.success Then
                             rlocal = InventarioZerarStocksComSobras(dataDocAnterior, param, lista, DocZerarStockSobras)
                         End If
@@ -458,12 +458,12 @@ Public Class Inventario
                             rlocal = InventarioAcertarStocksComSobras(Datadoc, param, lista, DocAcerto)
                         End If
 
-                    Case 0 'Sem quebras
+                    Case EnumPreparacaoInventarioTipo.InventarioInicial 'Sem quebras
                         If rlocal.resType = ArmResult.EnumResultType.success Then
                             rlocal = InventarioInicial(Datadoc, param, lista, DocAcerto)
                         End If
 
-                    Case 2 'Variação entre stk contado e existente
+                    Case EnumPreparacaoInventarioTipo.InventarioInicialZeraSocks 'Variação entre stk contado e existente
                         If rlocal.resType = ArmResult.EnumResultType.success Then
                             rlocal = InventarioZerarStocksComSobras(dataDocAnterior, param, lista, DocZerarStockSobras)
                         End If

@@ -35,7 +35,7 @@ Public Class NextGcoApi
         If Right(mFileName, 1) = "\" Then
             mFileName = mFileName + cFileName
         Else
-            mFileName = mFileName + "\" + "velvovoNxtTransito.VELVOVO"
+            mFileName = mFileName + "\" + cFileName
         End If
         ' The default version GE_CEM2022 picks the SAGE1GCOAPI30 prefix and the Base100C class in
         ' CreateNextApiObject. Set the version before IniciarApi if another one is needed.
@@ -49,7 +49,7 @@ Public Class NextGcoApi
         If Right(mFileName, 1) = "\" Then
             mFileName = mFileName + cFileName
         Else
-            mFileName = mFileName + "\" + "velvovoNxtTransito.VELVOVO"
+            mFileName = mFileName + "\" + cFileName
         End If
         VersaoGestaoEmpresarial = VersoesGestaoEmpresarial.GE_CEM2022
     End Sub
@@ -61,7 +61,7 @@ Public Class NextGcoApi
         If Right(mFileName, 1) = "\" Then
             mFileName = mFileName + cFileName
         Else
-            mFileName = mFileName + "\" + "velvovoNxtTransito.VELVOVO"
+            mFileName = mFileName + "\" + cFileName
         End If
         VersaoGestaoEmpresarial = VersoesGestaoEmpresarial.GE_CEM2022
     End Sub
