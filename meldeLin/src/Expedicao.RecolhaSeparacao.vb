@@ -16,7 +16,7 @@ Partial Public Class Expedicao
     ''' article, Ordem and Estado.
     ''' </summary>
     Public Function RecolhaProximoArtGet(ByVal UtilizadorId As Integer, ByVal Terminal As String, ByVal EncomendaId As Integer, ByVal CodArtigo As String, ByVal Ordem As Integer, ByVal Estado As Integer) As List(Of velvovo_ARM_RecolhaProximoArtigo_Get_Result)
-        Dim ArrResutl As ObjectResult(Of velvovo_ARM_RecolhaProximoArtigo_Get_Result) = Nothing
+        Dim ArrResult As ObjectResult(Of velvovo_ARM_RecolhaProximoArtigo_Get_Result) = Nothing
         Dim pResultado As Integer = 0
         Dim ErrorResult As String = String.Empty
 
@@ -25,7 +25,7 @@ Partial Public Class Expedicao
         mLog.LogInfo("ConExpedição::RecolhaProximoArtGet Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 
         Try
-            ArrResutl = mDbContexto.velvovo_ARM_RecolhaProximoArtigo_Get(UtilizadorId, Terminal, EncomendaId, CodArtigo, Ordem, Estado)
+            ArrResult = mDbContexto.velvovo_ARM_RecolhaProximoArtigo_Get(UtilizadorId, Terminal, EncomendaId, CodArtigo, Ordem, Estado)
         Catch ex As Exception
             ErrorResult = "ConExpedição::RecolhaProximoArtGet Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then
@@ -39,21 +39,21 @@ Partial Public Class Expedicao
 
         ' An ObjectResult can be enumerated only once. ToList reads it a single time into a list
         ' the caller can reuse.
-        Return ArrResutl.ToList
+        Return ArrResult.ToList
     End Function
 
     ''' <summary>
     ''' Returns the collection rows for one article of the order.
     ''' </summary>
     Public Function RecolhaArtigoGet(ByVal UtilizadorId As Integer, ByVal Terminal As String, ByVal EncomendaId As Integer, ByVal CodArtigo As String) As List(Of velvovo_ARM_RecolhaArtigo_Get_Result)
-        Dim ArrResutl As ObjectResult(Of velvovo_ARM_RecolhaArtigo_Get_Result) = Nothing
+        Dim ArrResult As ObjectResult(Of velvovo_ARM_RecolhaArtigo_Get_Result) = Nothing
         Dim pResultado As Integer = 0
         Dim ErrorResult As String = String.Empty
 
         mLog.LogInfo("ConExpedição::RecolhaArtigoGet Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 
         Try
-            ArrResutl = mDbContexto.velvovo_ARM_RecolhaArtigo_Get(UtilizadorId, Terminal, EncomendaId, CodArtigo)
+            ArrResult = mDbContexto.velvovo_ARM_RecolhaArtigo_Get(UtilizadorId, Terminal, EncomendaId, CodArtigo)
         Catch ex As Exception
             ErrorResult = "ConExpedição::RecolhaArtigoGet Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then
@@ -65,21 +65,21 @@ Partial Public Class Expedicao
 
         mLog.LogInfo("ConExpedição::RecolhaArtigoGet Fim", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 
-        Return ArrResutl.ToList
+        Return ArrResult.ToList
     End Function
 
     ''' <summary>
     ''' Returns all collection articles of the order for the given Ordem and Estado.
     ''' </summary>
     Public Function RecolhaArtigosGet(ByVal UtilizadorId As Integer, ByVal Terminal As String, ByVal EncomendaId As Integer, ByVal Ordem As Integer, ByVal Estado As Integer) As List(Of velvovo_ARM_RecolhaArtigos_Get_Result)
-        Dim ArrResutl As ObjectResult(Of velvovo_ARM_RecolhaArtigos_Get_Result) = Nothing
+        Dim ArrResult As ObjectResult(Of velvovo_ARM_RecolhaArtigos_Get_Result) = Nothing
         Dim pResultado As Integer = 0
         Dim ErrorResult As String = String.Empty
 
         mLog.LogInfo("ConExpedição::RecolhaArtigosGet Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 
         Try
-            ArrResutl = mDbContexto.velvovo_ARM_RecolhaArtigos_Get(UtilizadorId, Terminal, EncomendaId, Ordem, Estado)
+            ArrResult = mDbContexto.velvovo_ARM_RecolhaArtigos_Get(UtilizadorId, Terminal, EncomendaId, Ordem, Estado)
         Catch ex As Exception
             ErrorResult = "ConExpedição::RecolhaArtigosGet Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then
@@ -91,11 +91,11 @@ Partial Public Class Expedicao
 
         mLog.LogInfo("ConExpedição::RecolhaArtigosGet Fim", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 
-        Return ArrResutl.ToList
+        Return ArrResult.ToList
     End Function
 
     Public Function RecolhaArtigosExGet(ByVal UtilizadorId As Integer, ByVal EncomendaId As Integer, ByVal Ordem As Integer, ByVal Estado As Integer) As List(Of velvovo_ARM_RecolhaArtigosEX_Get_Result)
-        Dim ArrResutl As ObjectResult(Of velvovo_ARM_RecolhaArtigosEX_Get_Result) = Nothing
+        Dim ArrResult As ObjectResult(Of velvovo_ARM_RecolhaArtigosEX_Get_Result) = Nothing
         Dim pResultado As Integer = 0
         Dim ErrorResult As String = String.Empty
 
@@ -103,7 +103,7 @@ Partial Public Class Expedicao
 
         Try
             ' This variant has no terminal argument and always passes an empty string for it.
-            ArrResutl = mDbContexto.velvovo_ARM_RecolhaArtigosEX_Get(UtilizadorId, "", EncomendaId, Ordem, Estado)
+            ArrResult = mDbContexto.velvovo_ARM_RecolhaArtigosEX_Get(UtilizadorId, "", EncomendaId, Ordem, Estado)
         Catch ex As Exception
             ErrorResult = "ConExpedição::RecolhaArtigosGetEx Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then
@@ -115,7 +115,7 @@ Partial Public Class Expedicao
 
         mLog.LogInfo("ConExpedição::RecolhaArtigosGetEx Fim", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 
-        Return ArrResutl.ToList
+        Return ArrResult.ToList
     End Function
 
     ''' <summary>
@@ -155,14 +155,14 @@ Partial Public Class Expedicao
     ''' the caller.
     ''' </summary>
     Public Function SeparacaoQuantidadeSet(ByVal UtilizadorId As Integer, ByVal Terminal As String, ByVal EncomendaId As Integer, ByVal CodArtigo As String, ByVal Quantidade As Double) As List(Of velvovo_ARM_SeparacaoQuantidade_Set_Result)
-        Dim ArrResutl As ObjectResult(Of velvovo_ARM_SeparacaoQuantidade_Set_Result) = Nothing
+        Dim ArrResult As ObjectResult(Of velvovo_ARM_SeparacaoQuantidade_Set_Result) = Nothing
         Dim pResultado As Integer = 0
         Dim ErrorResult As String = String.Empty
 
         mLog.LogInfo("ConExpedição::SeparacaoQuantidadeSet Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 
         Try
-            ArrResutl = mDbContexto.velvovo_ARM_SeparacaoQuantidade_Set(UtilizadorId, Terminal, EncomendaId, CodArtigo, Quantidade)
+            ArrResult = mDbContexto.velvovo_ARM_SeparacaoQuantidade_Set(UtilizadorId, Terminal, EncomendaId, CodArtigo, Quantidade)
         Catch ex As Exception
             ErrorResult = "ConExpedição::SeparacaoQuantidadeSet Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then
@@ -174,14 +174,14 @@ Partial Public Class Expedicao
 
         mLog.LogInfo("ConExpedição::SeparacaoQuantidadeSet Fim", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 
-        Return ArrResutl.ToList
+        Return ArrResult.ToList
     End Function
 
     ''' <summary>
     ''' Returns the next article to separate for the order, as chosen by the procedure.
     ''' </summary>
     Public Function SeparacaoProximoArtGet(ByVal UtilizadorId As Integer, ByVal Terminal As String, ByVal EncomendaId As Integer, ByVal CodArtigo As String, ByVal Ordem As Integer, ByVal Estado As Integer) As List(Of velvovo_ARM_SeparacaoProximoArtigo_Get_Result)
-        Dim ArrResutl As ObjectResult(Of velvovo_ARM_SeparacaoProximoArtigo_Get_Result) = Nothing
+        Dim ArrResult As ObjectResult(Of velvovo_ARM_SeparacaoProximoArtigo_Get_Result) = Nothing
         Dim pResultado As Integer = 0
         Dim ErrorResult As String = String.Empty
 
@@ -195,7 +195,7 @@ Partial Public Class Expedicao
                      & " Estado:" & Estado.ToString, EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 
         Try
-            ArrResutl = mDbContexto.velvovo_ARM_SeparacaoProximoArtigo_Get(UtilizadorId, Terminal, EncomendaId, CodArtigo, Ordem, Estado)
+            ArrResult = mDbContexto.velvovo_ARM_SeparacaoProximoArtigo_Get(UtilizadorId, Terminal, EncomendaId, CodArtigo, Ordem, Estado)
         Catch ex As Exception
             ErrorResult = "ConExpedição::SeparacaoProximoArtGet Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then
@@ -207,18 +207,18 @@ Partial Public Class Expedicao
 
         mLog.LogInfo("ConExpedição::SeparacaoProximoArtGet Fim", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 
-        Return ArrResutl.ToList
+        Return ArrResult.ToList
     End Function
 
     Public Function SeparacaoArtigoGet(ByVal UtilizadorId As Integer, ByVal Terminal As String, ByVal EncomendaId As Integer, ByVal CodArtigo As String) As List(Of velvovo_ARM_SeparacaoArtigo_Get_Result)
-        Dim ArrResutl As ObjectResult(Of velvovo_ARM_SeparacaoArtigo_Get_Result) = Nothing
+        Dim ArrResult As ObjectResult(Of velvovo_ARM_SeparacaoArtigo_Get_Result) = Nothing
         Dim pResultado As Integer = 0
         Dim ErrorResult As String = String.Empty
 
         mLog.LogInfo("ConExpedição::SeparacaoArtigoGet Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 
         Try
-            ArrResutl = mDbContexto.velvovo_ARM_SeparacaoArtigo_Get(UtilizadorId, Terminal, EncomendaId, CodArtigo)
+            ArrResult = mDbContexto.velvovo_ARM_SeparacaoArtigo_Get(UtilizadorId, Terminal, EncomendaId, CodArtigo)
         Catch ex As Exception
             ErrorResult = "ConExpedição::SeparacaoArtigoGet Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then
@@ -230,11 +230,11 @@ Partial Public Class Expedicao
 
         mLog.LogInfo("ConExpedição::SeparacaoArtigoGet Fim", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 
-        Return ArrResutl.ToList
+        Return ArrResult.ToList
     End Function
 
     Public Function SeparacaoArtigosGet(ByVal UtilizadorId As Integer, ByVal Terminal As String, ByVal EncomendaId As Integer, ByVal Ordem As Integer, ByVal Estado As Integer) As List(Of velvovo_ARM_SeparacaoArtigos_Get_Result)
-        Dim ArrResutl As ObjectResult(Of velvovo_ARM_SeparacaoArtigos_Get_Result) = Nothing
+        Dim ArrResult As ObjectResult(Of velvovo_ARM_SeparacaoArtigos_Get_Result) = Nothing
         Dim pResultado As Integer = 0
         Dim ErrorResult As String = String.Empty
         Dim bTemArtigos As Boolean = False
@@ -242,7 +242,7 @@ Partial Public Class Expedicao
         mLog.LogInfo("ConExpedição::SeparacaoArtigosGet Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 
         Try
-            ArrResutl = mDbContexto.velvovo_ARM_SeparacaoArtigos_Get(UtilizadorId, Terminal, EncomendaId, Ordem, Estado)
+            ArrResult = mDbContexto.velvovo_ARM_SeparacaoArtigos_Get(UtilizadorId, Terminal, EncomendaId, Ordem, Estado)
         Catch ex As Exception
             ErrorResult = "ConExpedição::SeparacaoArtigosGet Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then
@@ -254,7 +254,7 @@ Partial Public Class Expedicao
 
         mLog.LogInfo("ConExpedição::SeparacaoArtigosGet Fim", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 
-        Return ArrResutl.ToList
+        Return ArrResult.ToList
     End Function
 
     ''' <summary>
@@ -305,17 +305,17 @@ Partial Public Class Expedicao
     ''' </summary>
     Public Function SeparacaoPercentagemQuantGet(ByVal EncomendaId As Integer) As Double
         Dim Percentagem As Double = 0
-        Dim ArrResutl As ObjectResult(Of velvovo_ARM_SeparacaoQuantSatisfeita_Get_Result) = Nothing
+        Dim ArrResult As ObjectResult(Of velvovo_ARM_SeparacaoQuantSatisfeita_Get_Result) = Nothing
         Dim ErrorResult As String = String.Empty
 
         mLog.LogInfo("ConExpedição::SeparacaoPercentagemQuantGet Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 
         Try
-            ArrResutl = mDbContexto.velvovo_ARM_SeparacaoQuantSatisfeita_Get(EncomendaId)
+            ArrResult = mDbContexto.velvovo_ARM_SeparacaoQuantSatisfeita_Get(EncomendaId)
 
             ' Only the first row is used, because the loop exits after one pass. An empty result
             ' leaves the percentage at 0.
-            For Each item In ArrResutl
+            For Each item In ArrResult
                 ' A zero needed total is skipped to avoid dividing by zero, so the result stays 0.
                 ' For example, 30 separated of 120 needed gives 25.
                 If item.TOTQNTNEC <> 0 Then
