@@ -201,7 +201,6 @@ Partial Public Class Expedicao
     ''' The procedure's return value is not read. True means only that the call raised no exception.
     ''' </summary>
     Public Function EncomendaEmConferenciaReabreSet(ByVal EncomendaId As Integer) As Boolean
-        Dim numrows As Integer = 0
         Dim msgerro As String = String.Empty
         Dim res As Boolean = True
 
@@ -389,7 +388,6 @@ Partial Public Class Expedicao
     Private Function ApiInicializar() As ArmResult
         Dim result As New ArmResult(ArmResult.EnumResultType.success)
         Dim resInt As Int64 = 0
-        Dim IdDocOri As Int64 = 0
         Dim msgerro As String = ""
 
         Try
@@ -441,7 +439,6 @@ Partial Public Class Expedicao
     ''' </summary>
     Public Function EncomendaUpdateObs(ByVal encId As Int64, ByVal userId As Integer, ByVal obs As String) As ArmResult
         Dim result As New ArmResult(ArmResult.EnumResultType.success)
-        Dim numrows As Integer = 0
         Try
             Dim q = From p In mDbContexto.velvovo_ARM_Encomendas
                     Where p.Id = encId

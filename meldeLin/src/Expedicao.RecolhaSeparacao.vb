@@ -17,7 +17,6 @@ Partial Public Class Expedicao
     ''' </summary>
     Public Function RecolhaProximoArtGet(ByVal UtilizadorId As Integer, ByVal Terminal As String, ByVal EncomendaId As Integer, ByVal CodArtigo As String, ByVal Ordem As Integer, ByVal Estado As Integer) As List(Of velvovo_ARM_RecolhaProximoArtigo_Get_Result)
         Dim ArrResult As ObjectResult(Of velvovo_ARM_RecolhaProximoArtigo_Get_Result) = Nothing
-        Dim pResultado As Integer = 0
         Dim ErrorResult As String = String.Empty
 
         ' Start and end messages are written only when TipoLog is EmDebug. Error messages pass
@@ -47,7 +46,6 @@ Partial Public Class Expedicao
     ''' </summary>
     Public Function RecolhaArtigoGet(ByVal UtilizadorId As Integer, ByVal Terminal As String, ByVal EncomendaId As Integer, ByVal CodArtigo As String) As List(Of velvovo_ARM_RecolhaArtigo_Get_Result)
         Dim ArrResult As ObjectResult(Of velvovo_ARM_RecolhaArtigo_Get_Result) = Nothing
-        Dim pResultado As Integer = 0
         Dim ErrorResult As String = String.Empty
 
         mLog.LogInfo("ConExpedição::RecolhaArtigoGet Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
@@ -73,7 +71,6 @@ Partial Public Class Expedicao
     ''' </summary>
     Public Function RecolhaArtigosGet(ByVal UtilizadorId As Integer, ByVal Terminal As String, ByVal EncomendaId As Integer, ByVal Ordem As Integer, ByVal Estado As Integer) As List(Of velvovo_ARM_RecolhaArtigos_Get_Result)
         Dim ArrResult As ObjectResult(Of velvovo_ARM_RecolhaArtigos_Get_Result) = Nothing
-        Dim pResultado As Integer = 0
         Dim ErrorResult As String = String.Empty
 
         mLog.LogInfo("ConExpedição::RecolhaArtigosGet Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
@@ -96,7 +93,6 @@ Partial Public Class Expedicao
 
     Public Function RecolhaArtigosExGet(ByVal UtilizadorId As Integer, ByVal EncomendaId As Integer, ByVal Ordem As Integer, ByVal Estado As Integer) As List(Of velvovo_ARM_RecolhaArtigosEX_Get_Result)
         Dim ArrResult As ObjectResult(Of velvovo_ARM_RecolhaArtigosEX_Get_Result) = Nothing
-        Dim pResultado As Integer = 0
         Dim ErrorResult As String = String.Empty
 
         mLog.LogInfo("ConExpedição::RecolhaArtigosGetEx Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
@@ -156,7 +152,6 @@ Partial Public Class Expedicao
     ''' </summary>
     Public Function SeparacaoQuantidadeSet(ByVal UtilizadorId As Integer, ByVal Terminal As String, ByVal EncomendaId As Integer, ByVal CodArtigo As String, ByVal Quantidade As Double) As List(Of velvovo_ARM_SeparacaoQuantidade_Set_Result)
         Dim ArrResult As ObjectResult(Of velvovo_ARM_SeparacaoQuantidade_Set_Result) = Nothing
-        Dim pResultado As Integer = 0
         Dim ErrorResult As String = String.Empty
 
         mLog.LogInfo("ConExpedição::SeparacaoQuantidadeSet Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
@@ -182,7 +177,6 @@ Partial Public Class Expedicao
     ''' </summary>
     Public Function SeparacaoProximoArtGet(ByVal UtilizadorId As Integer, ByVal Terminal As String, ByVal EncomendaId As Integer, ByVal CodArtigo As String, ByVal Ordem As Integer, ByVal Estado As Integer) As List(Of velvovo_ARM_SeparacaoProximoArtigo_Get_Result)
         Dim ArrResult As ObjectResult(Of velvovo_ARM_SeparacaoProximoArtigo_Get_Result) = Nothing
-        Dim pResultado As Integer = 0
         Dim ErrorResult As String = String.Empty
 
         ' Only this method logs its input values. This helps trace which article and order a
@@ -212,7 +206,6 @@ Partial Public Class Expedicao
 
     Public Function SeparacaoArtigoGet(ByVal UtilizadorId As Integer, ByVal Terminal As String, ByVal EncomendaId As Integer, ByVal CodArtigo As String) As List(Of velvovo_ARM_SeparacaoArtigo_Get_Result)
         Dim ArrResult As ObjectResult(Of velvovo_ARM_SeparacaoArtigo_Get_Result) = Nothing
-        Dim pResultado As Integer = 0
         Dim ErrorResult As String = String.Empty
 
         mLog.LogInfo("ConExpedição::SeparacaoArtigoGet Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
@@ -235,9 +228,7 @@ Partial Public Class Expedicao
 
     Public Function SeparacaoArtigosGet(ByVal UtilizadorId As Integer, ByVal Terminal As String, ByVal EncomendaId As Integer, ByVal Ordem As Integer, ByVal Estado As Integer) As List(Of velvovo_ARM_SeparacaoArtigos_Get_Result)
         Dim ArrResult As ObjectResult(Of velvovo_ARM_SeparacaoArtigos_Get_Result) = Nothing
-        Dim pResultado As Integer = 0
         Dim ErrorResult As String = String.Empty
-        Dim bTemArtigos As Boolean = False
 
         mLog.LogInfo("ConExpedição::SeparacaoArtigosGet Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 

@@ -58,8 +58,6 @@ Partial Public Class Expedicao
             Try
                 mDbContexto.Dispose()
             Catch ex As Exception
-                Dim errText As String = "ConExpedição::Dispose Erro: " & ex.Message
-                If Not IsNothing(ex.InnerException) Then errText = errText & vbNewLine & "Inner : " & ex.InnerException.Message
             End Try
 
         End If
@@ -202,7 +200,6 @@ Partial Public Class Expedicao
         Dim res As Double = 0
 
         Dim linePerc As System.Nullable(Of Decimal) = New Decimal(0)
-        Dim msg As String = String.Empty
 
         mLog.LogInfo("ConExpedição::EncomendaPercSatisfacaoGet Inicio", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
         Try
@@ -490,7 +487,6 @@ Partial Public Class Expedicao
         ' The procedure returns a result set instead of a plain code, so the caller gets the rows
         ' it produces for the recorded quantity.
         Dim result As System.Data.Entity.Core.Objects.ObjectResult(Of velvovo_ARM_RecolhaQuantidade_Set_Result) = Nothing
-        Dim resCode As Integer = 0
         Dim errText As String = String.Empty
 
         mLog.LogInfo("ConExpedição::RecolhaQuantidadeSet Inicio", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))

@@ -21,7 +21,6 @@ Public Class Inventario
     Dim gl_dbContexto As brameRel.GestArmEntities = Nothing
     Private mSettings As Settings = Nothing
     Private mLog As WinLogger = Nothing
-    Private mDebugActivo As Boolean = False
     Private mNxtApi As NextGcoApi = Nothing
 
 #End Region
@@ -37,7 +36,6 @@ Public Class Inventario
         mSettings = New Settings
         gl_dbContexto = New brameRel.GestArmEntities(mSettings.ConnectionString)
         mLog = New WinLogger(cLogFileName)
-        mDebugActivo = (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
         mNxtApi = New NextGcoApi()
     End Sub
 
@@ -272,7 +270,6 @@ Public Class Inventario
         Dim Header As brameRel.velvovo_ARM_Inventario_Hdr = Nothing
         Dim resfinal As New ArmResult(ArmResult.EnumResultType.success, "")
         Dim queryheader As IQueryable(Of brameRel.velvovo_ARM_Inventario_Hdr)
-        Dim linhas As List(Of brameRel.velvovo_ARM_Inventario_Hdr)
         Dim vResMsg As String = String.Empty
         Try
             ' verifica que o Header ainda existe 
@@ -986,7 +983,6 @@ Public Class Inventario
             Dim lastindex As Integer = 0
             Dim lin As brameRel.velvovo_ARM_InventarioLinhasToDoc_Get_Result = Nothing
             Dim qtdlin As Double = 0
-            Dim EntMaisSaidas As Double = 0
             If rlocal.resType = ArmResult.EnumResultType.success Then
                 For Each lin In LnsPrep
                     ' A negative count is posted as its absolute value, e.g. -5 becomes 5.

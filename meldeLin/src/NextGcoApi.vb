@@ -380,7 +380,6 @@ Public Class NextGcoApi
 
     Public Function NextDocComercialAlocar() As Object
         Dim oInst1 As Object = Nothing
-        Dim lRet As Long = 0
         Try
             oInst1 = CreateNextApiObject("SageNGCOApi.DocumentoComercial")
         Catch ex As Exception
@@ -391,7 +390,6 @@ Public Class NextGcoApi
     End Function
     Public Function NextDocComercialLinhaAlocar() As Object
         Dim oInst1 As Object = Nothing
-        Dim lRet As Long = 0
         Try
             oInst1 = CreateNextApiObject("SageNGCOApi.DocumentosGcLin")
         Catch ex As Exception
@@ -495,7 +493,6 @@ Public Class NextGcoApi
     Public Function NextDocComercialFinalizar(ByRef oDoc As Object, iOrigem As Integer, bCriar As Boolean, bFinalizar As Boolean, ByRef sMsg As String) As Boolean
         Dim bRet As Boolean = False
         Dim lRet As Long
-        Dim oDocFinalizar As Object = Nothing
 
         Try
             oDoc.Origem = iOrigem

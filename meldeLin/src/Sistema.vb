@@ -17,7 +17,6 @@ Public Class Sistema
 
     Dim gl_Settings As Settings = Nothing
     Private mLog As WinLogger = Nothing
-    Private mDebugActivo As Boolean = False
 
     ''' <summary>
     ''' Settings are read first because the context's connection string comes from them.
@@ -569,7 +568,7 @@ Public Class Sistema
         resTerminal = gl_Settings.PostoId
 
         ''Valida de se existe na tabela de postos
-        Dim tmpRes As ArmResult = PostoValidation(resTerminal)
+        PostoValidation(resTerminal)
 
         Return resTerminal
     End Function

@@ -91,7 +91,6 @@ Public Class Utilizadores
     ''' <returns>Objecto com o utilizador selecionado. Retorna Nothing se não existir ou erro</returns>
     ''' <remarks></remarks>
     Public Function GetById(ByVal Id As Integer) As brameRel.velvovo_ARM_Utilizadores_Get_Result
-        Dim iResulUtil As Integer = 0
         Dim Ut As brameRel.velvovo_ARM_Utilizadores_Get_Result = Nothing
 
         Dim lista As ObjectResult(Of brameRel.velvovo_ARM_Utilizadores_Get_Result) = mDbContexto.velvovo_ARM_Utilizadores_Get(Id)

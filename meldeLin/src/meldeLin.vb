@@ -239,7 +239,7 @@ Public Class Settings
     Private Sub LerConfigExternal()
         Dim xmlDoc As New Xml.XmlDocument()
         Dim nodeList As XmlNodeList
-        Dim sPercurso, sKey, sValue As String
+        Dim sPercurso As String
         Dim attrColl As XmlAttributeCollection
 
         ' CurDir is the process working directory, which need not be the executable's folder. A
@@ -253,7 +253,6 @@ Public Class Settings
             attrColl = node.Attributes
             ' Attributes are read by position, so the key must be the first attribute and the
             ' value the second. Unknown keys are skipped, and a repeated key keeps its last value.
-            sKey = attrColl(0).Value
             Select Case attrColl(0).Value
                 Case "ApiUser"
                     Me.mVelvovoUserApiNext = attrColl(1).Value
