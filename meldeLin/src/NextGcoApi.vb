@@ -75,7 +75,7 @@ Public Class NextGcoApi
             If disposing Then
                 Me.Terminar()
             Else
-                mLog.LogInfo("NextGcoApi::Dispose com disposing=false, isto é não termina, mas com mInitialized=" & Me.mInitialized.ToString, CBool(mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
+                mLog.LogInfo("NextGcoApi::Dispose com disposing=false, isto é não termina, mas com mInitialized=" & Me.mInitialized.ToString, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
             End If
         End If
         Me.disposed = True
@@ -140,7 +140,7 @@ Public Class NextGcoApi
         Dim sErroTexto As String = ""
         Dim sCurUser As String = ""
         mLog.LogInfo("## NGCOAPI ## INICIAR INI: PercWin <" & sPercWin & "> PercLog <" & sFlLog & "> Empresa <" & sEmp &
-                      "> User <" & sLogin & "> Password <****>", EventLogEntryType.Warning, 9998, CBool(mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
+                      "> User <" & sLogin & "> Password <****>", EventLogEntryType.Warning, 9998, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
         sCurUser = sLogin
 
         IniciarApi = 0
@@ -230,10 +230,10 @@ Public Class NextGcoApi
         If IniciarApi <> 0 Then
             mLog.LogInfo("Next Api Iniciar Erro : " & sMsgErro, EventLogEntryType.Error, 0, True)
         Else
-            mLog.LogInfo("Next Api Iniciar OK : " & sMsgErro, CBool(mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
+            mLog.LogInfo("Next Api Iniciar OK : " & sMsgErro, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
         End If
         mLog.LogInfo("## NGCOAPI ## INICIAR FIM : PercWin <" & sPercWin & "> PercLog <" & sFlLog & "> Empresa <" & sEmp &
-                  "> User <" & sCurUser & ">", EventLogEntryType.Warning, 9998, CBool(mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
+                  "> User <" & sCurUser & ">", EventLogEntryType.Warning, 9998, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
     End Function
     ''' <summary>
     ''' When no session is open this only writes to the log, so a second call, for example from
@@ -241,7 +241,7 @@ Public Class NextGcoApi
     ''' </summary>
     Public Sub Terminar()
         Dim lManRet As Long
-        mLog.LogInfo("## NGCOAPI ## TERMINAR    INI", EventLogEntryType.Warning, 9999, CBool(mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
+        mLog.LogInfo("## NGCOAPI ## TERMINAR    INI", EventLogEntryType.Warning, 9999, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
         If mInitialized = True Then
             If IsNothing(mNxtApi) = False Then
                 Try
@@ -252,17 +252,17 @@ Public Class NextGcoApi
                     releaseObject(mNxtApi)
                     releaseObject(mNxtParAplicacao)
                     mInitialized = False
-                    mLog.LogInfo("Next Api libertada Com exito ", CBool(mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
+                    mLog.LogInfo("Next Api libertada Com exito ", mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
                 Catch ex As Exception
                     mLog.LogInfo("Next Api Terminar Erro " & ex.Message, EventLogEntryType.Error, 0, True)
                 End Try
             Else
-                mLog.LogInfo("Atenção! Terminar API com  mNxtApi=nothing", CBool(mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
+                mLog.LogInfo("Atenção! Terminar API com  mNxtApi=nothing", mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
             End If
         Else
-            mLog.LogInfo("Atenção! Terminar API com  mInitialized=false", CBool(mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
+            mLog.LogInfo("Atenção! Terminar API com  mInitialized=false", mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
         End If
-        mLog.LogInfo("## NGCOAPI ## TERMINAR    FIM", EventLogEntryType.Warning, 9999, CBool(mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
+        mLog.LogInfo("## NGCOAPI ## TERMINAR    FIM", EventLogEntryType.Warning, 9999, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
     End Sub
     ''' <summary>
     ''' Reads the first ERRO element of SageNGCOApi.xml in the log folder. For example, "C:\Logs\"
@@ -349,16 +349,16 @@ Public Class NextGcoApi
                     'Try again
                     Threading.Thread.Sleep(1000)
                     obj = AlocarComObject(sNextApiName & "." & sObjName)
-                    mLog.LogInfo("NextGcoApi::CreateNextApiObject Alocação Fase 2", EventLogEntryType.Information, 0, CBool(mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
+                    mLog.LogInfo("NextGcoApi::CreateNextApiObject Alocação Fase 2", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
                 End If
                 If IsNothing(obj) = True Then
                     'Try again
                     Threading.Thread.Sleep(1000)
                     obj = AlocarComObject(sNextApiName & "." & sObjName)
-                    mLog.LogInfo("NextGcoApi::CreateNextApiObject Alocação Fase 3", EventLogEntryType.Information, 0, CBool(mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
+                    mLog.LogInfo("NextGcoApi::CreateNextApiObject Alocação Fase 3", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
                 End If
                 If IsNothing(obj) = True Then
-                    mLog.LogInfo("NextGcoApi::CreateNextApiObject Não fez alocação", EventLogEntryType.Information, 0, CBool(mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
+                    mLog.LogInfo("NextGcoApi::CreateNextApiObject Não fez alocação", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
                 End If
 
 
@@ -421,7 +421,7 @@ Public Class NextGcoApi
     Public Function NextDocComercialLer(sTpDoc As String, lNumDoc As Long, iSerie As Integer, iAno As Integer, ByRef sMsg As String) As Object
         Dim oInst1 As Object = Nothing
         Dim lRet As Long = 0
-        mLog.LogInfo("NextConn:NextDocComercialLer Inicio Tipo " & sTpDoc & " Serie " & iSerie.ToString & " Numero " & lNumDoc.ToString & " Ano " & iAno.ToString, CBool(mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
+        mLog.LogInfo("NextConn:NextDocComercialLer Inicio Tipo " & sTpDoc & " Serie " & iSerie.ToString & " Numero " & lNumDoc.ToString & " Ano " & iAno.ToString, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
         Try
             sMsg = ""
             oInst1 = CreateNextApiObject("SageNGCOApi.DocumentoComercial")
@@ -440,7 +440,7 @@ Public Class NextGcoApi
             mLog.LogInfo("NextConn:NextDocComercialLer Erro " & ex.Message & " Inner " & If(ex.InnerException Is Nothing, "", ex.InnerException.Message), EventLogEntryType.Error, 0, True)
             NextDocumentoLibertaObjecto(oInst1)
         End Try
-        mLog.LogInfo("NextConn:NextDocComercialLer Fim", CBool(mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
+        mLog.LogInfo("NextConn:NextDocComercialLer Fim", mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
         Return oInst1
     End Function
     ''' <summary>
@@ -451,7 +451,7 @@ Public Class NextGcoApi
         Dim oInst1 As Object = Nothing
         Dim lRet As Long = 0
         Dim bRemoveOK As Boolean = False
-        mLog.LogInfo("NextConn:NextDocComercialDelete Inicio Tipo " & sTpDoc & " Serie " & iSerie.ToString & " Numero " & lNumDoc.ToString & " Ano " & iAno.ToString, CBool(mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
+        mLog.LogInfo("NextConn:NextDocComercialDelete Inicio Tipo " & sTpDoc & " Serie " & iSerie.ToString & " Numero " & lNumDoc.ToString & " Ano " & iAno.ToString, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
         Try
             sMsg = ""
             oInst1 = CreateNextApiObject("SageNGCOApi.DocumentoComercial")
@@ -482,7 +482,7 @@ Public Class NextGcoApi
 
             NextDocumentoLibertaObjecto(oInst1)
         End Try
-        mLog.LogInfo("NextConn:NextDocComercialDelete Fim", CBool(mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
+        mLog.LogInfo("NextConn:NextDocComercialDelete Fim", mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
         Return bRemoveOK
     End Function
     ''' <summary>
@@ -529,11 +529,11 @@ Public Class NextGcoApi
                             lRet = oDoc.Finalizar(sAnoFinal, sDocFinal, sSerieFinal, lNumDocFinal)
                             If lRet = 0 Then
                                 sMsg = oDoc.AllLogFileMessages
-                                mLog.LogInfo("NextConn:NextDocComercialFinalizar " & sMsg, CBool(mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
+                                mLog.LogInfo("NextConn:NextDocComercialFinalizar " & sMsg, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
                                 sMsg = ""
                             Else
                                 sMsg = oDoc.UltimaMensagem
-                                mLog.LogInfo("NextConn:NextDocComercialFinalizar " & sMsg, CBool(mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
+                                mLog.LogInfo("NextConn:NextDocComercialFinalizar " & sMsg, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
                             End If
 
 
