@@ -27,14 +27,14 @@ Partial Public Class Expedicao
             If result.Count = 0 Then Exit Try
             MyNEXTconnection = New NxtBase(mLog, mSettings.NxtUserAlt, mSettings.NxtPassWordAlt, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 
-            Dim mErro As Integer = MyNEXTconnection.IniciarApi(mSettings.NxtPercursoNextWin, _
+            Dim iErro As Integer = MyNEXTconnection.IniciarApi(mSettings.NxtPercursoNextWin, _
                                                             mSettings.NxtPercursoLog, _
                                                             mSettings.NxtEmpresa, _
                                                             mSettings.NxtUser, _
                                                             mSettings.NxtPassWord)
             ' Any nonzero return from IniciarApi counts as failure. Exit Try skips the annulment,
             ' but Finally still ends the session.
-            If mErro Then
+            If iErro Then
                 resultado.resType = ArmResult.EnumResultType.error
                 resultado.resMessage = "Erro ao iniciar API NEXT"
                 mLog.LogInfo("ArmConnector:StockDaEncomendaAnularReserva " & resultado.resMessage, True)

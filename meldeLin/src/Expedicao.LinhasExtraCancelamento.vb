@@ -143,7 +143,7 @@ Partial Public Class Expedicao
         Dim res As New ArmResult(ArmResult.EnumResultType.success, "")
         ' This is the output parameter the procedure fills in. It starts at 0, so it reads as
         ' success unless the procedure sets it.
-        Dim p1 As New System.Data.Entity.Core.Objects.ObjectParameter("RESULT", 0)
+        Dim pResultado As New System.Data.Entity.Core.Objects.ObjectParameter("RESULT", 0)
         Dim resSP As Integer = 0
         Dim stError As String = String.Empty
         mLog.LogInfo("ConExpedição::EncomendaCancelar Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
@@ -152,11 +152,11 @@ Partial Public Class Expedicao
             ' in one transaction: a refused cancel annuls nothing, and an annulment the ERP refuses
             ' keeps the order in expedition.
             Using transaccao = mDbContexto.Database.BeginTransaction()
-                resSP = mDbContexto.velvovo_ARM_PrepEncomendasEmExpedicao_Del(EncomendaId, UtilizadorId, p1)
+                resSP = mDbContexto.velvovo_ARM_PrepEncomendasEmExpedicao_Del(EncomendaId, UtilizadorId, pResultado)
                 ' The procedure's result code comes from the RESULT output parameter, not from the
                 ' call's return value. Zero means the order was cancelled. Any other code is turned
                 ' into a message by ErrorDescription and returned as an error.
-                resSP = CInt(p1.Value)
+                resSP = CInt(pResultado.Value)
 
                 If resSP <> 0 Then
                     res.resMessage = ErrorDescription(resSP)

@@ -118,13 +118,13 @@ Public Class Inventario
         Dim s As Integer
         ' The initial values give the output parameters their types, Int32 and DateTime. The
         ' procedure writes the real values.
-        Dim Err As New Objects.ObjectParameter("Erro", 0)
-        Dim dxE As New Objects.ObjectParameter("DataExiste", Now)
+        Dim pErro As New Objects.ObjectParameter("Erro", 0)
+        Dim pDataExiste As New Objects.ObjectParameter("DataExiste", Now)
         Try
             Erro = 0
-            s = Me.gl_dbContexto.velvovo_ARM_InventarioContagem_Integrar(IdContagem, idPreparacao, Comando, Err, dxE)
+            s = Me.gl_dbContexto.velvovo_ARM_InventarioContagem_Integrar(IdContagem, idPreparacao, Comando, pErro, pDataExiste)
 
-            Select Case Err.Value
+            Select Case pErro.Value
                 Case 11090
                     r.resType = ArmResult.EnumResultType.error
                     r.resMessage = "Problemas na Integração. Contagem indicada não existe."
@@ -132,7 +132,7 @@ Public Class Inventario
                 Case 11091
                     r.resType = ArmResult.EnumResultType.error
                     r.resMessage = "Problemas na Integração." & vbNewLine & "Já foram integradas contagens do artigo com  outra data."
-                    DataExistente = dxE.Value
+                    DataExistente = pDataExiste.Value
                     Erro = 11091
                 Case 0
             End Select
@@ -151,13 +151,13 @@ Public Class Inventario
     ''' </summary>
     Public Function ContagemUpdate(Id As Integer, UnidadeContagem As String, contagemfinal As Double, armazem As String) As ArmResult
 
-        Dim s As Integer
+        Dim numrows As Integer
         Dim r As New ArmResult(ArmResult.EnumResultType.success, "")
 
         Try
-            s = gl_dbContexto.velvovo_ARM_InventarioContagem_Upd(Id, UnidadeContagem, contagemfinal, armazem)
+            numrows = gl_dbContexto.velvovo_ARM_InventarioContagem_Upd(Id, UnidadeContagem, contagemfinal, armazem)
 
-            Select Case s
+            Select Case numrows
                 Case 0
                     r.resType = ArmResult.EnumResultType.error
                     r.resMessage = "Problemas em ContagensUpdate na actualização da contagem. Não foi possivel localizar a contagem"

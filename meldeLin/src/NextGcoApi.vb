@@ -509,15 +509,15 @@ Public Class NextGcoApi
                             'transfere o documento
                             Dim sDocFinal As String = ""
                             Dim lNumDocFinal As Long = Nothing
-                            Dim sSerieFinal As Short = Nothing
-                            Dim sAnoFinal As Int16 = 0
+                            Dim iSerieFinal As Short = Nothing
+                            Dim iAnoFinal As Int16 = 0
 
                             ' The document key is copied out here because the reference to oDoc is
                             ' released just below and cannot be read afterwards.
                             sDocFinal = oDoc.cab.TipoDocumento
                             lNumDocFinal = CType(oDoc.cab.NossoNoDocumento, Long)
-                            sSerieFinal = CType(oDoc.cab.Serie, Int16)
-                            sAnoFinal = CType(oDoc.cab.Ano, Short)
+                            iSerieFinal = CType(oDoc.cab.Serie, Int16)
+                            iAnoFinal = CType(oDoc.cab.Ano, Short)
 
                             ' Finalizar is called on a newly allocated document object using the
                             ' copied key, not on the instance that was inserted. Because oDoc is
@@ -526,7 +526,7 @@ Public Class NextGcoApi
                             oDoc = NextDocComercialAlocar()
                             ' Finalizar takes its arguments as year, type, series, number, which
                             ' is not the type, number, series, year order that Ler uses.
-                            lRet = oDoc.Finalizar(sAnoFinal, sDocFinal, sSerieFinal, lNumDocFinal)
+                            lRet = oDoc.Finalizar(iAnoFinal, sDocFinal, iSerieFinal, lNumDocFinal)
                             If lRet = 0 Then
                                 sMsg = oDoc.AllLogFileMessages
                                 mLog.LogInfo("NextConn:NextDocComercialFinalizar " & sMsg, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)

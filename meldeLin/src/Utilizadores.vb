@@ -45,10 +45,10 @@ Public Class Utilizadores
     ''' <remarks></remarks>
     Public Function ValidateLogin(ByVal usercod As String, ByVal password As String) As Long
         Dim id As Long = 0
-        Dim lerrCode As New ObjectParameter("ID", id)
+        Dim pId As New ObjectParameter("ID", id)
         Dim pass As String = velvovoCore.HelperCore.Encripta(password)
-        mDbContexto.velvovo_ARM_Utilizadores_ValidateLogin(usercod, pass, lerrCode)
-        ValidateLogin = lerrCode.Value
+        mDbContexto.velvovo_ARM_Utilizadores_ValidateLogin(usercod, pass, pId)
+        ValidateLogin = pId.Value
     End Function
 
     ''' <summary>
