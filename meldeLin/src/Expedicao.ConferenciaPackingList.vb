@@ -235,11 +235,7 @@ Partial Public Class Expedicao
     End Function
 
     Public Function PackingListDel(ByVal Encomenda As Int64) As Int64
-        Dim q As Int64 = 0
-
-        q = mDbContexto.velvovo_ARM_PackingList_Del(Encomenda)
-
-        Return q
+        Return mDbContexto.velvovo_ARM_PackingList_Del(Encomenda)
     End Function
 
     ''' <summary>
@@ -247,12 +243,8 @@ Partial Public Class Expedicao
     ''' packing list for the order has been removed. The count from the delete is not used.
     ''' </summary>
     Public Function PackingListRebuild(ByVal Encomenda As Int64) As List(Of velvovo_ARM_PackingList_Get_Result)
-        Dim q As List(Of velvovo_ARM_PackingList_Get_Result) = New List(Of velvovo_ARM_PackingList_Get_Result)
-        Dim res As Int64
-
-        res = mDbContexto.velvovo_ARM_PackingList_Del(Encomenda)
-        q = PackingListGet(Encomenda)
-        Return q
+        mDbContexto.velvovo_ARM_PackingList_Del(Encomenda)
+        Return PackingListGet(Encomenda)
     End Function
 
     ''' <summary>
@@ -262,16 +254,12 @@ Partial Public Class Expedicao
     Public Function PackingListLineAdd(ByVal Encomenda As Int64, ByVal EncLinha As Int64, ByVal artigo As String, ByVal nome As String, _
                     ByVal codbarras As String, ByVal factor As Double, ByVal unidades As Double, ByVal caixas As Int32, _
                     ByVal paletes As String, ByVal ordem As Int64) As Int64
-        Dim q As Int64
-        q = mDbContexto.velvovo_ARM_PackingList_LineAdd(Encomenda, EncLinha, artigo, nome, codbarras, factor, unidades, caixas, _
+        Return mDbContexto.velvovo_ARM_PackingList_LineAdd(Encomenda, EncLinha, artigo, nome, codbarras, factor, unidades, caixas, _
                                                     paletes, ordem)
-        Return q
     End Function
 
     Public Function PackingListLineDel(ByVal lineId As Integer) As Int64
-        Dim q As Int64
-        q = mDbContexto.velvovo_ARM_PackingList_LineDel(lineId)
-        Return q
+        Return mDbContexto.velvovo_ARM_PackingList_LineDel(lineId)
     End Function
     ''' <summary>
     ''' lineId picks the line to update. The other arguments are sent in the same order as in
@@ -280,10 +268,8 @@ Partial Public Class Expedicao
     Public Function PackingListLineUpd(ByVal lineId As Integer, ByVal Encomenda As Int64, ByVal EncLinha As Int64, ByVal artigo As String, ByVal nome As String, _
                     ByVal codbarras As String, ByVal factor As Double, ByVal unidades As Double, ByVal caixas As Int32, _
                     ByVal paletes As String, ByVal ordem As Int64) As Int64
-        Dim q As Int64
-        q = mDbContexto.velvovo_ARM_PackingList_LineUpd(lineId, Encomenda, EncLinha, artigo, nome, codbarras, factor, unidades, caixas, _
+        Return mDbContexto.velvovo_ARM_PackingList_LineUpd(lineId, Encomenda, EncLinha, artigo, nome, codbarras, factor, unidades, caixas, _
                                                     paletes, ordem)
-        Return q
     End Function
 
     ''' <summary>
@@ -493,12 +479,7 @@ Partial Public Class Expedicao
     ''' ArtigoDaEncomendaUpdateQntRecolhida, which changes only QntRec.
     ''' </summary>
     Public Function ArtigoDaEncomendaUpdate(ByVal linId As Int64, ByVal qntrec As Double, ByVal qntsep As Double, ByVal qnttrf As Double, ByVal trflin As Int64) As Int64
-        Dim q As Int64 = 0
-
-        q = mDbContexto.velvovo_ARM_ArtigosEncomenda_Upd(linId, qntrec, qntsep, qnttrf, trflin)
-
-        Return q
-
+        Return mDbContexto.velvovo_ARM_ArtigosEncomenda_Upd(linId, qntrec, qntsep, qnttrf, trflin)
     End Function
     ''' <summary>
     ''' Only QntRec is changed, through the tracked entity; the other quantities on the line are

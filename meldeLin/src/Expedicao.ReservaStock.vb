@@ -34,9 +34,7 @@ Partial Public Class Expedicao
     End Function
 
     Public Function EncomendaColocaEmRecolha(Encomenda As Long, UserId As Long, Terminal As String) As Long
-        Dim res As Long = 0
-        res = mDbContexto.velvovo_ARM_EncomendaToRecolha_Ins(Encomenda, Terminal, UserId)
-        Return res
+        Return mDbContexto.velvovo_ARM_EncomendaToRecolha_Ins(Encomenda, Terminal, UserId)
     End Function
 
     Public Function ArtigosEmRecolha() As List(Of velvovo_ARM_ArtigosEmRecolha_Get_Result)
