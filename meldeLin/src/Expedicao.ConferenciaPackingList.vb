@@ -13,7 +13,6 @@ Partial Public Class Expedicao
     ''' </summary>
     Public Function EncomendaProntaSet(ByVal UtilizadorId As Integer, ByVal Terminal As String, ByVal EncomendaId As Integer) As ArmResult
         Dim result As New ArmResult(ArmResult.EnumResultType.success)
-        Dim numrows As Integer = 0
         Dim msgerro As String = String.Empty
         Dim linha As String
 
@@ -46,7 +45,7 @@ Partial Public Class Expedicao
             ' The check has to finish before this call. A single failing line is enough to stop
             ' the procedure that marks the order ready.
             If result.resType <> ArmResult.EnumResultType.error Then
-                numrows = mDbContexto.velvovo_ARM_PrepEncomendasParaPronta_Set(EncomendaId, Terminal, UtilizadorId)
+                mDbContexto.velvovo_ARM_PrepEncomendasParaPronta_Set(EncomendaId, Terminal, UtilizadorId)
             End If
         Catch ex As Exception
             ' Only the first level of InnerException is added. Deeper causes do not appear in the
@@ -150,12 +149,11 @@ Partial Public Class Expedicao
 
     Public Function EncomendaConvertidaSet(ByVal Tpdoc As String, ByVal Numdoc As Integer, ByVal Serie As Integer, ByVal Ano As Integer) As ArmResult
         Dim result As New ArmResult(ArmResult.EnumResultType.success)
-        Dim numrows As Integer = 0
         Dim msgerro As String = String.Empty
 
         mLog.LogInfo("ConExpedição::EncomendaConvertidaSet Inicio", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
         Try
-            numrows = mDbContexto.velvovo_ARM_PrepEncomendaConvertida_Set(Tpdoc, Serie, Ano, Numdoc)
+            mDbContexto.velvovo_ARM_PrepEncomendaConvertida_Set(Tpdoc, Serie, Ano, Numdoc)
         Catch ex As Exception
             msgerro = "ConExpedição::EncomendaConvertidaSet Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then

@@ -339,13 +339,12 @@ Partial Public Class Expedicao
         ' after the call.
         Dim NumLin As New ObjectParameter("NUMLIN", 0)
         Dim NumLinSat As New ObjectParameter("NUMLINSAT", 0)
-        Dim pRetorno As Integer = 0
         Dim ErrorResult As String = String.Empty
 
         mLog.LogInfo("ConExpedição::SeparacaoPercentagemLinhasGet Inicio", EventLogEntryType.Information, 0, mSettings.TipoLog = Settings.EnumTipoLog.EmDebug)
 
         Try
-            pRetorno = mDbContexto.velvovo_ARM_SeparacaoLinhasSatisfeitas_Get(EncomendaId, NumLin, NumLinSat)
+            mDbContexto.velvovo_ARM_SeparacaoLinhasSatisfeitas_Get(EncomendaId, NumLin, NumLinSat)
             ' The output parameter values are Objects and are compared and divided late-bound.
             ' With no lines the percentage stays 0.
             If NumLin.Value <> 0 Then

@@ -82,12 +82,11 @@ Public Class Inventario
         ' Mantemos esta correção devido a algumas bases terem sido alteradas, 
         ' nas outras com o sql executado uma vez a par com a versão mais actual elimina o impacto.
         ' primeira instalação - Dez/2019
-        Dim result As Integer
         ' For licence version BC, in any letter case, the correcting procedure runs before every
         ' read. Its return value is not used.
         If UCase(mSettings.LicenciamentoVersao) = "BC" Then
             ' corrige bug
-            result = gl_dbContexto.velvovo_ARM_InventarioContagemBC_Get
+            gl_dbContexto.velvovo_ARM_InventarioContagemBC_Get()
         End If
 
         olista = gl_dbContexto.velvovo_ARM_InventarioContagem_Get(IIf(Integradas, -1, 0))
@@ -115,14 +114,13 @@ Public Class Inventario
     ''' </summary>
     Public Function ContagemIntegrar(idPreparacao As Integer, IdContagem As Integer, Comando As Integer, ByRef Erro As Integer, ByRef DataExistente As Date) As ArmResult
         Dim r As New ArmResult(ArmResult.EnumResultType.success, "")
-        Dim s As Integer
         ' The initial values give the output parameters their types, Int32 and DateTime. The
         ' procedure writes the real values.
         Dim pErro As New Objects.ObjectParameter("Erro", 0)
         Dim pDataExiste As New Objects.ObjectParameter("DataExiste", Now)
         Try
             Erro = 0
-            s = Me.gl_dbContexto.velvovo_ARM_InventarioContagem_Integrar(IdContagem, idPreparacao, Comando, pErro, pDataExiste)
+            Me.gl_dbContexto.velvovo_ARM_InventarioContagem_Integrar(IdContagem, idPreparacao, Comando, pErro, pDataExiste)
 
             Select Case pErro.Value
                 Case 11090
@@ -246,7 +244,7 @@ Public Class Inventario
         Dim idlocal As New Objects.ObjectParameter("IdHdr", 0)
         Try
 
-            Dim result As Integer = gl_dbContexto.velvovo_ARM_Inventario_Ins(datacriacao, descr, Tipo, idlocal)
+            gl_dbContexto.velvovo_ARM_Inventario_Ins(datacriacao, descr, Tipo, idlocal)
 
             Id = idlocal.Value
 
@@ -485,7 +483,7 @@ Public Class Inventario
                 ' documents.
                 If rlocal.resType = ArmResult.EnumResultType.success Then
                     Try
-                        Dim result As Integer = gl_dbContexto.velvovo_ARM_InventarioLinhasGerados_Set(idPreparacao, listIds, DocAcerto.Tipo, DocAcerto.Numero, DocAcerto.Serie, DocZerarStockQuebras.Tipo, DocZerarStockQuebras.Numero, DocZerarStockQuebras.Serie, DocZerarStockSobras.Tipo, DocZerarStockSobras.Numero, DocZerarStockSobras.Serie)
+                        gl_dbContexto.velvovo_ARM_InventarioLinhasGerados_Set(idPreparacao, listIds, DocAcerto.Tipo, DocAcerto.Numero, DocAcerto.Serie, DocZerarStockQuebras.Tipo, DocZerarStockQuebras.Numero, DocZerarStockQuebras.Serie, DocZerarStockSobras.Tipo, DocZerarStockSobras.Numero, DocZerarStockSobras.Serie)
                     Catch ex As Exception
                         rlocal = New ArmResult(ArmResult.EnumResultType.error, "Problemas em PreparacaoLinhasGeraDocumento." & vbNewLine & ex.Message)
                     End Try

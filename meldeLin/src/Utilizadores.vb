@@ -132,7 +132,7 @@ Public Class Utilizadores
         Dim arm_res As New ArmResult(ArmResult.EnumResultType.success, "")
         Dim lerrCode As New ObjectParameter("ERRO", 0)
         Dim pass As String = velvovoCore.HelperCore.Encripta(password)
-        Dim rows As Integer = mDbContexto.velvovo_ARM_Utilizadores_Upd(id, codutil, nome, pass, nivel, activo, lerrCode)
+        mDbContexto.velvovo_ARM_Utilizadores_Upd(id, codutil, nome, pass, nivel, activo, lerrCode)
         If lerrCode.Value <> 0 Then
             arm_res.resType = ArmResult.EnumResultType.error
             arm_res.resMessage = "Erro ao alterar utilizador." & vbNewLine & ErrorDescription(lerrCode.Value)
