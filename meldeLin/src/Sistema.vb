@@ -139,15 +139,15 @@ Public Class Sistema
     Function ParametrosAplicacaoGet() As brameRel.velvovo_ARM_Parametros
         ' Parameters are stored as a single row. If the table is empty this returns Nothing rather
         ' than throwing.
-        Dim tmp As IQueryable(Of brameRel.velvovo_ARM_Parametros) = Nothing
+        Dim query As IQueryable(Of brameRel.velvovo_ARM_Parametros) = Nothing
         Dim result As brameRel.velvovo_ARM_Parametros = Nothing
 
         ' Count and First below each run this query against the database, so the row is read
         ' twice.
-        tmp = gl_dbContexto.velvovo_ARM_Parametros.Select(Function(it) it).Take(1)
+        query = gl_dbContexto.velvovo_ARM_Parametros.Select(Function(it) it).Take(1)
 
-        If tmp.Count > 0 Then
-            result = tmp.First
+        If query.Count > 0 Then
+            result = query.First
         End If
 
 
@@ -166,7 +166,7 @@ Public Class Sistema
         ' Par.Id only decides between insert and update. With Id <= 0 a new row is created.
         ' Otherwise the row changed is the first one the table returns, not one matched on par.Id.
         Dim res As New ArmResult(ArmResult.EnumResultType.success, "")
-        Dim tmp As IQueryable(Of brameRel.velvovo_ARM_Parametros) = Nothing
+        Dim query As IQueryable(Of brameRel.velvovo_ARM_Parametros) = Nothing
         Dim update As brameRel.velvovo_ARM_Parametros = Nothing
 
         Try
@@ -175,8 +175,8 @@ Public Class Sistema
             Else
                 ' If the table is empty, First throws, and the catch turns that into an error
                 ' result with no row created.
-                tmp = gl_dbContexto.velvovo_ARM_Parametros.Select(Function(it) it).Take(1)
-                update = tmp.First()
+                query = gl_dbContexto.velvovo_ARM_Parametros.Select(Function(it) it).Take(1)
+                update = query.First()
             End If
 
             update.ArmazemCentral = par.ArmazemCentral
