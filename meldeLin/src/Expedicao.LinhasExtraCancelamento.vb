@@ -3,7 +3,7 @@ Imports brameRel
 Partial Public Class Expedicao
     Implements IDisposable
 
-#Region "Declarations"
+#Region "Linhas extra e cancelamento"
 
     Public Function SeparacaoLinhaExtraGet(ByVal linId As Integer) As velvovo_ARM_EncEmExpLines
         Dim query1 As IQueryable(Of velvovo_ARM_EncEmExpLines) = Nothing

@@ -6,7 +6,7 @@ Imports System.Xml
 ''' GestArm_Eg.EXE.Config in the working directory.
 ''' </summary>
 Public Class Settings
-#Region "Constantes do ficherio NETWIN"
+#Region "Constantes do ficheiro NETWIN"
     Private Const cNextWinName = "next.win"
     Private Const cNextWinComandoPercImg = "percimgweb"
     Private Const cNextSufixoPercImg = "_ARTG\"
