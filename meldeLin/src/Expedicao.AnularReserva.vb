@@ -3,7 +3,6 @@ Imports brameRel
 Imports mireTix
 
 Partial Public Class Expedicao
-    Implements IDisposable
 
     Public Enum EnumMomentoDeReservaStock As Integer
         EmExpedicao = 1

@@ -3,7 +3,6 @@ Imports System.Linq
 Imports System.Data.Objects
 
 Partial Public Class Expedicao
-    Implements IDisposable
 
 
     ''' <summary>

@@ -1,7 +1,6 @@
 Imports brameRel
 
 Partial Public Class Expedicao
-    Implements IDisposable
 
 #Region "Linhas extra e cancelamento"
 

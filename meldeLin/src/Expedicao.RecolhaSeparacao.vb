@@ -4,7 +4,6 @@ Imports System.Data.Objects
 Imports brameRel
 
 Partial Public Class Expedicao
-    Implements IDisposable
 
 #Region "Variáveis Privadas"
 
