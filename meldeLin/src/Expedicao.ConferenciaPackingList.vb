@@ -483,14 +483,14 @@ Partial Public Class Expedicao
     ''' left untouched. If no line matches linId, nothing is saved.
     ''' </summary>
     Public Function ArtigoDaEncomendaUpdateQntRecolhida(ByVal linId As Int64, ByVal qntrec As Double) As Int64
-        Dim q As Int64 = 0
+        Dim res As Int64 = 0
 
-        Dim e = From p1 In mDbContexto.velvovo_ARM_EncEmExpLines
-                Where p1.Id = linId
-                Select p1
+        Dim lstl = From it In mDbContexto.velvovo_ARM_EncEmExpLines
+                Where it.Id = linId
+                Select it
 
-        If e.Count > 0 Then
-            With e.First
+        If lstl.Count > 0 Then
+            With lstl.First
 
                 .QntRec = qntrec
             End With
@@ -498,7 +498,7 @@ Partial Public Class Expedicao
             mDbContexto.SaveChanges()
         End If
 
-        Return q
+        Return res
 
     End Function
 
