@@ -253,16 +253,16 @@ Partial Public Class Expedicao
         Dim result As System.Data.Entity.Core.Objects.ObjectResult(Of velvovo_ARM_PrepEncomendasBoasParaRecolha_Get_Result) = Nothing
         Dim errText As String = String.Empty
 
-        mLog.LogInfo("ConExpedição::EncomendasBoasParaRecolhaoGet Inicio", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
+        mLog.LogInfo("ConExpedição::EncomendasBoasParaRecolhaGet Inicio", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
         Try
             result = mDbContexto.velvovo_ARM_PrepEncomendasBoasParaRecolha_Get(desde)
         Catch ex As Exception
-            errText = "ConExpedição::EncomendasBoasParaRecolhaoGet Erro: " & ex.Message
+            errText = "ConExpedição::EncomendasBoasParaRecolhaGet Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then errText = errText & vbNewLine & "Inner : " & ex.InnerException.Message
             mLog.LogInfo(errText, EventLogEntryType.Error, 0, True)
             Throw
         End Try
-        mLog.LogInfo("ConExpedição::EncomendasBoasParaRecolhaoGet Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
+        mLog.LogInfo("ConExpedição::EncomendasBoasParaRecolhaGet Fim", EventLogEntryType.Information, 0, (mSettings.TipoLog = Settings.EnumTipoLog.EmDebug))
 
         Return result.ToList()
     End Function
